@@ -268,19 +268,15 @@ Partial Public Class frmNonoView
             ' gastrCommPort when the form is built.
             mamscPort(i) = New System.IO.Ports.SerialPort()
             mamscPort(i).BaudRate = 38400
-            mamscPort(i).DiscardNull = False
             mamscPort(i).DtrEnable = False
             mamscPort(i).Handshake = System.IO.Ports.Handshake.None
             ' ReadLine ends at a carriage return, so a reply that has no CR waits until
             ' ReadTimeout.
             mamscPort(i).NewLine = vbCr
             mamscPort(i).Parity = System.IO.Ports.Parity.None
-            mamscPort(i).ParityReplace = CByte(63)
             mamscPort(i).PortName = gastrCommPort(i)
             mamscPort(i).ReadBufferSize = 1024
             mamscPort(i).ReadTimeout = cIntReadTimeout
-            ' A threshold of 1 raises DataReceived for every byte that arrives, not once per line.
-            mamscPort(i).ReceivedBytesThreshold = 1
             mamscPort(i).RtsEnable = False
             mamscPort(i).StopBits = System.IO.Ports.StopBits.One
             mamscPort(i).WriteBufferSize = 1024
@@ -544,7 +540,7 @@ Partial Public Class frmNonoView
     '--------------------------------------------------------------------------
 
     '　自動ログファイル名を生成するオブジェクト
-    Protected WithEvents mudtAutoSaveFileName As AutoSaveFileName
+    Private WithEvents mudtAutoSaveFileName As AutoSaveFileName
 
     '--------------------------------------------------------------------------
     '時刻

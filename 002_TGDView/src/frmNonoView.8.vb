@@ -695,6 +695,7 @@ Continue_For:
         gfrmLog.SetObjectMaxMinConboBox()
 
         gfrmLog.mudtLogDatas = mudtLogDatas.Clone
+        gfrmLog.mudtFusenDatas = mudtFusenDatas
         gfrmLog.Text = Me.Text & "(LOG)"
 
         gfrmLog.Show()

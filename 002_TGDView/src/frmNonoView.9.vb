@@ -24,8 +24,8 @@ Partial Public Class frmNonoView
                 blnReturn = LoadLogFile(dlgOpen.FileName, mudtLogDatas, mudtFusenDatas)
             Else
                 Dim rc As Integer = LoadFile_AutoSave(dlgOpen.FileName, mudtLogDatas, mudtFusenDatas)
-                ' The return code is masked before it is tested.
-                If (rc And 0) = 0 Then
+                ' ヘッダ不正(1)と読込エラー(cintInvalidPosition)は開けない
+                If (rc And (1 Or cintInvalidPosition)) = 0 Then
                     blnReturn = True
                 Else
                     blnReturn = False

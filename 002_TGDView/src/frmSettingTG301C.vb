@@ -202,15 +202,20 @@ Public Class frmSettingTG301C
                 cboEmission.SelectedIndex = 0
         End Select
 
-        ' Only stored codes 2 and 3 are recognised. Every other code shows as the first item and
-        ' is saved as 2.
+        ' 不明なコードは対数(2)を表示する
         Select Case gaudtSetting(mintNo).bytAnalog
-            Case 2
-                cboAnalog.SelectedIndex = 0
-            Case 3
-                cboAnalog.SelectedIndex = 1
+            Case 0, 1, 2, 3
+                cboAnalog.SelectedIndex = gaudtSetting(mintNo).bytAnalog
             Case Else
-                cboAnalog.SelectedIndex = 0
+                cboAnalog.SelectedIndex = 2
+        End Select
+
+        '測定開始・停止制御
+        Select Case gaudtSetting(mintNo).bytMeasureControl
+            Case 0, 1
+                cboMeasureControl.SelectedIndex = gaudtSetting(mintNo).bytMeasureControl
+            Case Else
+                cboMeasureControl.SelectedIndex = 0
         End Select
 
         Select Case gaudtSetting(mintNo).bytSensor
@@ -319,15 +324,14 @@ Public Class frmSettingTG301C
 
         gaudtSetting(mintNo).shtEmission = cboEmission.SelectedIndex
 
-        ' Combo positions 0 and 1 become codes 2 and 3. Any other position is saved as 2.
+        ' 選択位置がそのままコード(0:仮数 1:指数 2:対数 3:複合リニア)
         Select Case cboAnalog.SelectedIndex
-            Case 0
-                gaudtSetting(mintNo).bytAnalog = 2
-            Case 1
-                gaudtSetting(mintNo).bytAnalog = 3
+            Case 0, 1, 2, 3
+                gaudtSetting(mintNo).bytAnalog = cboAnalog.SelectedIndex
             Case Else
                 gaudtSetting(mintNo).bytAnalog = 2
         End Select
+        gaudtSetting(mintNo).bytMeasureControl = cboMeasureControl.SelectedIndex
 
         gaudtSetting(mintNo).bytSensor = cboSensor.SelectedIndex
         ' Stored in hundredths, the same scale LoadSetting expects.

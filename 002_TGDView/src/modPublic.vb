@@ -1541,7 +1541,7 @@ Err:
         Next
 
         ' メインフォームの起動
-        Application.Run(New TGDView.frmNonoView())
+        Application.Run(My.Forms.frmNonoView)
     End Sub
 
 End Module
