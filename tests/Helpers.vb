@@ -103,6 +103,8 @@ Public Class Modals
         Dim objForm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
         If objForm Is Nothing Then Exit Sub
         mobjLast = objForm
+        ' 同じフォーム(既定のインスタンス)がもう一度開いても答えられるよう、閉じたら忘れる
+        AddHandler objForm.VisibleChanged, AddressOf OnHidden
         Dim objField = objForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         If objField IsNot Nothing Then Texts.Add(CStr(objField.GetValue(objForm)))
         If mqueActs.Count = 0 Then
@@ -111,6 +113,12 @@ Public Class Modals
         Else
             mqueActs.Dequeue()(objForm)
         End If
+    End Sub
+
+    Private Sub OnHidden(ByVal sender As Object, ByVal e As EventArgs)
+        If CType(sender, Form).Visible Then Exit Sub
+        RemoveHandler CType(sender, Form).VisibleChanged, AddressOf OnHidden
+        If sender Is mobjLast Then mobjLast = Nothing
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
