@@ -163,13 +163,13 @@ Public Module Program
 
     ''' <summary>ボタン等を押し、押した処理の中で開くモーダル画面に順に答える</summary>
     Public Function Press(ByVal objTarget As Object, ParamArray aActs() As Action(Of Form)) As Modals
-        Dim objModals As New Modals(aActs)
-        If TypeOf objTarget Is Button Then
-            CType(objTarget, Button).PerformClick()
-        Else
-            CType(objTarget, ToolStripItem).PerformClick()
-        End If
-        objModals.Dispose()
-        Return objModals
+        Using objModals As New Modals(aActs)
+            If TypeOf objTarget Is Button Then
+                CType(objTarget, Button).PerformClick()
+            Else
+                CType(objTarget, ToolStripItem).PerformClick()
+            End If
+            Return objModals
+        End Using
     End Function
 End Module

@@ -1288,14 +1288,15 @@ SET_PARAM10:
                 GoTo SET_END
             End If
         End If
-' No doubling happens before ECT, so ECT shares the PRN ZERO bit. For 1020001 and 1020002, which
-' send both commands, the bit ends up showing the ECT result only.
+' No doubling happens before ECT, so ECT shares the PRN ZERO bit. For 1020001, 1020002 and 1030100,
+' which send both commands, the bit ends up showing the ECT result only.
 SET_PARAM11:
         '===================
         '*************************************************************
         'ECT(ECTコマンド発行)
         If udtSetting.intTGVer = &H1020001 Or _
                       udtSetting.intTGVer = &H2010000 Or _
+                      udtSetting.intTGVer = &H1030100 Or _
                       udtSetting.intTGVer = &H1020002 Then
             strReply = SendCommandSingle(intNo, "ECT")
             intflg = intflg Or intFlgBase
