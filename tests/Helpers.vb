@@ -157,7 +157,11 @@ Public Module Program
                                       End Using
                                   End Sub
         objTimer.Start()
-        TGDView.modPublic.Main(astrArgs)
+        Try
+            TGDView.modPublic.Main(astrArgs)
+        Finally
+            objTimer.Stop()
+        End Try
         If exError IsNot Nothing Then ExceptionDispatchInfo.Capture(exError).Throw()
     End Sub
 
