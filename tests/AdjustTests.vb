@@ -98,7 +98,7 @@ Public Class AdjustTests
     <TestCase("TG200C", "btnAEMSetting", "CH1:MOD STANDBY", "CH1:MOD", "測定の停止に失敗しました。")>
     <TestCase("TG200C", "btnAEMSetting", "CH1:MOD MEAS", "CH1:MOD", "測定の開始に失敗しました。")>
     Public Sub FailedReplyShowsFailure(strModel As String, strButton As String, strEcho As String, strReply As String, strMessage As String)
-        Using objGauges As New Gauges(strModel), objRelay As New Relay(objGauges.strPort, strEcho, strReply)
+        Using objGauges As New Gauges(strModel), objRelay As New Relay(objGauges.strPort, Function(p, l) If(l = strEcho AndAlso p = strEcho, strReply, l))
             RunMain(objRelay.strPort, 1,
                 Sub(v)
                     Measure(v)
@@ -149,61 +149,5 @@ Public Class AdjustTests
     Private Shared Function PressInAdjust(ByVal v As TGDView.frmNonoView, ParamArray astrButtons() As String) As List(Of String)
         Return PressInAdjust(v, Nothing, astrButtons)
     End Function
-
-    ''' <summary>
-    ''' プログラムと代役の間の中継。strEcho と同じ行が二行続いたとき(設定コマンドのエコーと返答)、
-    ''' 二行目を strReply に差し替える。
-    ''' </summary>
-    Private Class Relay
-        Implements IDisposable
-        Public ReadOnly strPort As String
-        Private ReadOnly mobjSocat As Process
-
-        Public Sub New(ByVal strGaugePort As String, ByVal strEcho As String, ByVal strReply As String)
-            strPort = strGaugePort & "-relay"
-            Dim strMid As String = strGaugePort & "-mid"
-            mobjSocat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & strPort & " pty,raw,echo=0,link=" & strMid) With {.UseShellExecute = False})
-            Gauges.Until(Function() IO.File.Exists(strPort) AndAlso IO.File.Exists(strMid), 5000)
-            Dim strLast As String = Nothing
-            Pipe(strMid, strGaugePort, Function(l) l)
-            Pipe(strGaugePort, strMid, Function(l)
-                                           Dim blnHit As Boolean = (l = strEcho AndAlso strLast = strEcho)
-                                           strLast = If(blnHit, Nothing, l)
-                                           Return If(blnHit, strReply, l)
-                                       End Function)
-        End Sub
-
-        ''' <summary>strFrom から読んだ行(CR 区切り)を fncLine で変えて strTo へ書く</summary>
-        Private Shared Sub Pipe(ByVal strFrom As String, ByVal strTo As String, ByVal fncLine As Func(Of String, String))
-            Dim objIn As New IO.FileStream(strFrom, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite, 1)
-            Dim objOut As New IO.FileStream(strTo, IO.FileMode.Open, IO.FileAccess.Write, IO.FileShare.ReadWrite, 1)
-            Dim objThread As New Threading.Thread(
-                Sub()
-                    Dim objLine As New Text.StringBuilder
-                    Try
-                        Do
-                            Dim intByte As Integer = objIn.ReadByte()
-                            If intByte < 0 Then Exit Do
-                            If intByte <> 13 Then objLine.Append(ChrW(intByte)) : Continue Do
-                            Dim strLine As String = fncLine(objLine.ToString())
-                            objLine.Clear()
-                            Dim abytLine() As Byte = Text.Encoding.ASCII.GetBytes(strLine & vbCr)
-                            objOut.Write(abytLine, 0, abytLine.Length)
-                            objOut.Flush()
-                        Loop
-                    Catch
-                    End Try
-                End Sub) With {.IsBackground = True}
-            objThread.Start()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Try
-                mobjSocat.Kill()
-                mobjSocat.WaitForExit(2000)
-            Catch
-            End Try
-        End Sub
-    End Class
 
 End Class

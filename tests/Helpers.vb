@@ -177,3 +177,58 @@ Public Module Program
         End Using
     End Function
 End Module
+
+''' <summary>
+''' プログラムと代役の間の中継。代役からの各行を fncLine(直前の行, その行) の返す行に差し替えて
+''' プログラムへ渡す(代役が返さない応答を作るため)。
+''' </summary>
+Public Class Relay
+    Implements IDisposable
+    Public ReadOnly strPort As String
+    Private ReadOnly mobjSocat As Process
+
+    Public Sub New(ByVal strGaugePort As String, ByVal fncLine As Func(Of String, String, String))
+        strPort = strGaugePort & "-relay"
+        Dim strMid As String = strGaugePort & "-mid"
+        mobjSocat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & strPort & " pty,raw,echo=0,link=" & strMid) With {.UseShellExecute = False})
+        Gauges.Until(Function() IO.File.Exists(strPort) AndAlso IO.File.Exists(strMid), 5000)
+        Dim strLast As String = Nothing
+        Pipe(strMid, strGaugePort, Function(l) l)
+        Pipe(strGaugePort, strMid, Function(l)
+                                       Dim strOut As String = fncLine(strLast, l)
+                                       strLast = l
+                                       Return strOut
+                                   End Function)
+    End Sub
+
+    ''' <summary>strFrom から読んだ行(CR 区切り)を fncLine で変えて strTo へ書く</summary>
+    Private Shared Sub Pipe(ByVal strFrom As String, ByVal strTo As String, ByVal fncLine As Func(Of String, String))
+        Dim objIn As New IO.FileStream(strFrom, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite, 1)
+        Dim objOut As New IO.FileStream(strTo, IO.FileMode.Open, IO.FileAccess.Write, IO.FileShare.ReadWrite, 1)
+        Dim objThread As New Threading.Thread(
+            Sub()
+                Dim objLine As New Text.StringBuilder
+                Try
+                    Do
+                        Dim intByte As Integer = objIn.ReadByte()
+                        If intByte < 0 Then Exit Do
+                        If intByte <> 13 Then objLine.Append(ChrW(intByte)) : Continue Do
+                        Dim abytLine() As Byte = Text.Encoding.ASCII.GetBytes(fncLine(objLine.ToString()) & vbCr)
+                        objLine.Clear()
+                        objOut.Write(abytLine, 0, abytLine.Length)
+                        objOut.Flush()
+                    Loop
+                Catch
+                End Try
+            End Sub) With {.IsBackground = True}
+        objThread.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            mobjSocat.Kill()
+            mobjSocat.WaitForExit(2000)
+        Catch
+        End Try
+    End Sub
+End Class

@@ -50,8 +50,8 @@ Public Class PollTests
     <TestCase("GET 1.23 E-04 Pa", "          ,  FFFFFFFF")>
     <TestCase("ERROR", "          ,  FFFFFFFF")>
     Public Sub OtherRepliesGiveNoPressure(ByVal strReply As String, ByVal strField As String)
-        Using objDevice As New Scripted(strReply)
-            RunMain(objDevice.strPort, 1,
+        Using objGauges As New Gauges("TG102C"), objRelay As New Relay(objGauges.strPort, Function(p, l) If(p = "DGET 1", "CH1:" & strReply, l))
+            RunMain(objRelay.strPort, 1,
                 Sub(v)
                     Press(v.cmdStartGraph)
                     Press(v.cmdStopGraph)
@@ -101,50 +101,5 @@ Public Class PollTests
                                      v.lblPress1TM, v.lblPress1DGS}
         Return String.Join(" ", aobjLabels.Select(Function(l) l.Name.Substring(9) & ":" & If(l.Visible, l.ForeColor.Name, "-")))
     End Function
-
-    ''' <summary>DGET n に決まった1行を返す相手(PRS UNIT には Pa、他は復唱)。socat の擬似端末で待つ。</summary>
-    Private Class Scripted
-        Implements IDisposable
-
-        Public ReadOnly strPort As String
-        Private ReadOnly mobjSocat As Process
-
-        Public Sub New(ByVal strReply As String)
-            Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "tgd" & Guid.NewGuid().ToString("N").Substring(0, 8))
-            IO.Directory.CreateDirectory(strDir)
-            strPort = IO.Path.Combine(strDir, "prog")
-            Dim strFar As String = IO.Path.Combine(strDir, "gauge")
-            mobjSocat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & strPort & " pty,raw,echo=0,link=" & strFar) With {.UseShellExecute = False})
-            Gauges.Until(Function() IO.File.Exists(strPort) AndAlso IO.File.Exists(strFar), 5000)
-            Dim objStream As New IO.FileStream(strFar, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite, 1)
-            Dim objThread As New Threading.Thread(
-                Sub()
-                    Dim strLine As String = ""
-                    Try
-                        Do
-                            Dim intByte As Integer = objStream.ReadByte()
-                            If intByte < 0 Then Exit Do
-                            If intByte <> 13 Then strLine &= ChrW(intByte) : Continue Do
-                            Dim strAnswer As String = If(strLine.StartsWith("DGET "), "CH" & strLine.Substring(5) & ":" & strReply,
-                                                      If(strLine.EndsWith(":PRS UNIT"), strLine.Substring(0, 4) & "PRS Pa", strLine))
-                            Dim abytOut() As Byte = Text.Encoding.ASCII.GetBytes(strLine & vbCr & strAnswer & vbCr)
-                            objStream.Write(abytOut, 0, abytOut.Length)
-                            objStream.Flush()
-                            strLine = ""
-                        Loop
-                    Catch
-                    End Try
-                End Sub) With {.IsBackground = True}
-            objThread.Start()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Try
-                mobjSocat.Kill()
-                mobjSocat.WaitForExit(2000)
-            Catch
-            End Try
-        End Sub
-    End Class
 
 End Class
