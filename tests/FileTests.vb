@@ -53,15 +53,6 @@ Public Class FileTests
     End Function
 
     ''' <summary>グラフの点 intPoint にマウスを置き、出たツールチップを返す</summary>
-    Private Shared Function Hover(ByVal v As TGDView.frmNonoView, ByVal intPoint As Integer) As String
-        Dim objPoint As Point = v.picGraph.PointToScreen(New Point(v.picGraph.Width * intPoint \ 100, v.picGraph.Height \ 2))
-        v.ttpGraphData.SetToolTip(v.picGraph, "")
-        Cursor.Position = New Point(objPoint.X, objPoint.Y + 3)
-        Cursor.Position = objPoint
-        Gauges.Until(Function() v.ttpGraphData.GetToolTip(v.picGraph) <> "", 2000)
-        Return v.ttpGraphData.GetToolTip(v.picGraph)
-    End Function
-
     ''' <summary>メモ入力画面にメモを書いて OK</summary>
     Private Shared Function Memo(ByVal strMemo As String) As Action(Of Form)
         Return Sub(f)
@@ -79,14 +70,14 @@ Public Class FileTests
                 Sub(v)
                     StartIn(v)
                     Poll(v, 2)
-                    Dim strTip As String = Hover(v, 1)
+                    Dim strTip As String = GraphTip(v, v.picGraph.Width \ 100)
                     ' ログでないテキストは開けず、ログは空になる
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(strText), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts,
                                 [Is].EqualTo({"現データが廃棄されます。処理を続けますか？", "エラー。開けませんでした。"}))
-                    Assert.That(Hover(v, 1), [Is].EqualTo("Point=1"))
+                    Assert.That(GraphTip(v, v.picGraph.Width \ 100), [Is].EqualTo("Point=1"))
                     ' 本物のオートセーブは読める(空なので廃棄の確認は出ない)
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(gstrAutoSaveFileName), Modals.Answer(DialogResult.OK)).Texts, [Is].EqualTo({"ロード完了"}))
-                    Assert.That(Hover(v, 1), [Is].EqualTo(strTip).And.Contains("1 : "))
+                    Assert.That(GraphTip(v, v.picGraph.Width \ 100), [Is].EqualTo(strTip).And.Contains("1 : "))
                 End Sub)
         End Using
     End Sub
@@ -109,14 +100,14 @@ Public Class FileTests
                 Sub(v)
                     StartIn(v)
                     Poll(v, 3)
-                    Dim strTip As String = Hover(v, 1)
+                    Dim strTip As String = GraphTip(v, v.picGraph.Width \ 100)
                     Press(v.mnuFusenInput, Memo("before vent"))
                     Assert.That(Press(v.mnuMenuFileSave, Choose(strFile), Modals.Answer(DialogResult.OK)).Texts, [Is].EqualTo({"セーブ完了"}))
                     ' 新しい取得でログと付箋を消す(1件だけ)
                     Poll(v, 1, Modals.Answer(DialogResult.Yes))
-                    Assert.That(Hover(v, 1), [Is].EqualTo("Point=1"))
+                    Assert.That(GraphTip(v, v.picGraph.Width \ 100), [Is].EqualTo("Point=1"))
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(strFile), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts.Last(), [Is].EqualTo("ロード完了"))
-                    Assert.That(Hover(v, 1), [Is].EqualTo(strTip & vbCrLf & "before vent"))
+                    Assert.That(GraphTip(v, v.picGraph.Width \ 100), [Is].EqualTo(strTip & vbCrLf & "before vent"))
                 End Sub)
         End Using
     End Sub
@@ -129,7 +120,7 @@ Public Class FileTests
                 Sub(v)
                     StartIn(v)
                     Poll(v, 3)
-                    Hover(v, 1)
+                    GraphTip(v, v.picGraph.Width \ 100)
                     Press(v.mnuFusenInput, Memo("gas in, 2nd"))
                     Assert.That(Press(v.mnuMenuFileWrite, Choose(strFile), Modals.Answer(DialogResult.OK)).Texts, [Is].EqualTo({"保存完了"}))
                 End Sub)

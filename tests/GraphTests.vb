@@ -1,5 +1,4 @@
 ' グラフ: 表示切替、ズーム、スクロール、Y軸範囲、付箋メモ、右クリックのコピー、過去ログ参照
-Imports System.Reflection
 
 Public Class GraphTests
 
@@ -8,16 +7,9 @@ Public Class GraphTests
 
     ' --- 自前の道具 ---
 
-    ''' <summary>マウス移動/クリックを送る(フレームワークの OnMouseMove/OnMouseClick を呼ぶ)</summary>
-    Private Shared Sub Mouse(ByVal objControl As Control, ByVal intX As Integer, ByVal intY As Integer, Optional ByVal enmButton As MouseButtons = MouseButtons.None)
-        Dim strName As String = If(enmButton = MouseButtons.None, "OnMouseMove", "OnMouseClick")
-        GetType(Control).GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objControl, {New MouseEventArgs(enmButton, 1, intX, intY, 0)})
-    End Sub
-
     ''' <summary>グラフの x の位置のツールチップ1行目("Point=n")</summary>
     Private Shared Function PointAt(ByVal v As TGDView.frmNonoView, ByVal intX As Integer) As String
-        Mouse(v.picGraph, intX, v.picGraph.Height \ 2)
-        Return v.ttpGraphData.GetToolTip(v.picGraph).Split(ChrW(13))(0)
+        Return GraphTip(v, intX).Split(ChrW(13))(0)
     End Function
 
     ''' <summary>オートセーブファイルのデータ行を欄ごとに(0 = ch1 の圧力、1 = ch1 の状態)</summary>

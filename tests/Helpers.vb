@@ -165,6 +165,18 @@ Public Module Program
         If exError IsNot Nothing Then ExceptionDispatchInfo.Capture(exError).Throw()
     End Sub
 
+    ''' <summary>マウス移動/クリックを送る(フレームワークの OnMouseMove/OnMouseClick を呼ぶ)</summary>
+    Public Sub Mouse(ByVal objControl As Control, ByVal intX As Integer, ByVal intY As Integer, Optional ByVal enmButton As MouseButtons = MouseButtons.None)
+        Dim strName As String = If(enmButton = MouseButtons.None, "OnMouseMove", "OnMouseClick")
+        GetType(Control).GetMethod(strName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objControl, {New MouseEventArgs(enmButton, 1, intX, intY, 0)})
+    End Sub
+
+    ''' <summary>グラフの x の位置にマウスを置いたときのツールチップ</summary>
+    Public Function GraphTip(ByVal v As TGDView.frmNonoView, ByVal intX As Integer) As String
+        Mouse(v.picGraph, intX, v.picGraph.Height \ 2)
+        Return v.ttpGraphData.GetToolTip(v.picGraph)
+    End Function
+
     ''' <summary>ボタン等を押し、押した処理の中で開くモーダル画面に順に答える</summary>
     Public Function Press(ByVal objTarget As Object, ParamArray aActs() As Action(Of Form)) As Modals
         Using objModals As New Modals(aActs)

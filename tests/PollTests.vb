@@ -30,8 +30,7 @@ Public Class PollTests
                     Dim strFirst As String = Replies(objGauges)(0)
                     Dim strStatus As String = objGauges.Log.First(Function(l) l.StartsWith("> CH1:GET ")).Split(" "c)(5)
                     ' ログの最初の点
-                    MouseAt(v.picGraph, 0, 10)
-                    Assert.That(v.ttpGraphData.GetToolTip(v.picGraph), [Is].EqualTo("Point=0" & vbCrLf & "1 : " & strFirst & " / " & strStatus))
+                    Assert.That(GraphTip(v, 0), [Is].EqualTo("Point=0" & vbCrLf & "1 : " & strFirst & " / " & strStatus))
 
                     Press(v.cmdStopGraph)
                     Dim intCount As Integer = objGauges.Received().Count(Function(l) l.StartsWith("DGET"))
@@ -91,10 +90,6 @@ Public Class PollTests
     Private Shared Function DataRows() As String()
         Return IO.File.ReadAllLines(TGDView.modPublic.gstrAutoSaveFileName).SkipWhile(Function(l) Not l.StartsWith("L'homme")).Skip(1).ToArray()
     End Function
-
-    Private Shared Sub MouseAt(ByVal objControl As Control, ByVal intX As Integer, ByVal intY As Integer)
-        GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objControl, {New MouseEventArgs(MouseButtons.None, 0, intX, intY, 0)})
-    End Sub
 
     Private Shared Function Lamps(ByVal v As TGDView.frmNonoView) As String
         Dim aobjLabels() As Label = {v.lblPress1StateAlarm, v.lblPress1ALM, v.lblPress1WNG, v.lblPress1EMI, v.lblPress1SP1, v.lblPress1SP2,
