@@ -53,6 +53,11 @@ Public Class FileTests
     End Function
 
     ''' <summary>グラフの点 intPoint にマウスを置き、出たツールチップを返す</summary>
+    ''' <summary>グラフの点1 のツールチップ</summary>
+    Private Shared Function Point1(ByVal v As TGDView.frmNonoView) As String
+        Return GraphTip(v, v.picGraph.Width \ 100)
+    End Function
+
     ''' <summary>メモ入力画面にメモを書いて OK</summary>
     Private Shared Function Memo(ByVal strMemo As String) As Action(Of Form)
         Return Sub(f)
@@ -70,14 +75,14 @@ Public Class FileTests
                 Sub(v)
                     StartIn(v)
                     Poll(v, 2)
-                    Dim strTip As String = GraphTip(v, v.picGraph.Width \ 100)
+                    Dim strTip As String = Point1(v)
                     ' ログでないテキストは開けず、ログは空になる
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(strText), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts,
                                 [Is].EqualTo({"現データが廃棄されます。処理を続けますか？", "エラー。開けませんでした。"}))
-                    Assert.That(GraphTip(v, v.picGraph.Width \ 100), [Is].EqualTo("Point=1"))
+                    Assert.That(Point1(v), [Is].EqualTo("Point=1"))
                     ' 本物のオートセーブは読める(空なので廃棄の確認は出ない)
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(gstrAutoSaveFileName), Modals.Answer(DialogResult.OK)).Texts, [Is].EqualTo({"ロード完了"}))
-                    Assert.That(GraphTip(v, v.picGraph.Width \ 100), [Is].EqualTo(strTip).And.Contains("1 : "))
+                    Assert.That(Point1(v), [Is].EqualTo(strTip).And.Contains("1 : "))
                 End Sub)
         End Using
     End Sub
@@ -100,14 +105,14 @@ Public Class FileTests
                 Sub(v)
                     StartIn(v)
                     Poll(v, 3)
-                    Dim strTip As String = GraphTip(v, v.picGraph.Width \ 100)
+                    Dim strTip As String = Point1(v)
                     Press(v.mnuFusenInput, Memo("before vent"))
                     Assert.That(Press(v.mnuMenuFileSave, Choose(strFile), Modals.Answer(DialogResult.OK)).Texts, [Is].EqualTo({"セーブ完了"}))
                     ' 新しい取得でログと付箋を消す(1件だけ)
                     Poll(v, 1, Modals.Answer(DialogResult.Yes))
-                    Assert.That(GraphTip(v, v.picGraph.Width \ 100), [Is].EqualTo("Point=1"))
+                    Assert.That(Point1(v), [Is].EqualTo("Point=1"))
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(strFile), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts.Last(), [Is].EqualTo("ロード完了"))
-                    Assert.That(GraphTip(v, v.picGraph.Width \ 100), [Is].EqualTo(strTip & vbCrLf & "before vent"))
+                    Assert.That(Point1(v), [Is].EqualTo(strTip & vbCrLf & "before vent"))
                 End Sub)
         End Using
     End Sub
@@ -120,7 +125,7 @@ Public Class FileTests
                 Sub(v)
                     StartIn(v)
                     Poll(v, 3)
-                    GraphTip(v, v.picGraph.Width \ 100)
+                    Point1(v)
                     Press(v.mnuFusenInput, Memo("gas in, 2nd"))
                     Assert.That(Press(v.mnuMenuFileWrite, Choose(strFile), Modals.Answer(DialogResult.OK)).Texts, [Is].EqualTo({"保存完了"}))
                 End Sub)

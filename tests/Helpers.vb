@@ -16,8 +16,7 @@ Public Class Gauges
         IO.Directory.CreateDirectory(strDir)
         strPort = IO.Path.Combine(strDir, "prog")
         Dim strFar As String = IO.Path.Combine(strDir, "gauge")
-        mobjSocat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & strPort & " pty,raw,echo=0,link=" & strFar) With {.UseShellExecute = False})
-        Until(Function() IO.File.Exists(strPort) AndAlso IO.File.Exists(strFar), 5000)
+        mobjSocat = PtyPair(strPort, strFar)
         Dim objInfo As New ProcessStartInfo("mono", """" & IO.Path.Combine(strRoot, "stubs", "GaugeStub", "bin", "Debug", "net48", "GaugeStub.exe") & """ " & strFar & " " & String.Join(" ", astrModels)) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
         mobjStub = Process.Start(objInfo)
@@ -46,7 +45,18 @@ Public Class Gauges
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each objProcess As Process In {mobjStub, mobjSocat}
+        Kill(mobjStub, mobjSocat)
+    End Sub
+
+    ''' <summary>socat で擬似端末の対を作り、両端のリンクができるまで待つ</summary>
+    Public Shared Function PtyPair(ByVal strA As String, ByVal strB As String) As Process
+        Dim objSocat As Process = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & strA & " pty,raw,echo=0,link=" & strB) With {.UseShellExecute = False})
+        Until(Function() IO.File.Exists(strA) AndAlso IO.File.Exists(strB), 5000)
+        Return objSocat
+    End Function
+
+    Public Shared Sub Kill(ParamArray aobjProcesses() As Process)
+        For Each objProcess As Process In aobjProcesses
             Try
                 objProcess.Kill()
                 objProcess.WaitForExit(2000)
@@ -202,8 +212,7 @@ Public Class Relay
     Public Sub New(ByVal strGaugePort As String, ByVal fncLine As Func(Of String, String, String))
         strPort = strGaugePort & "-relay"
         Dim strMid As String = strGaugePort & "-mid"
-        mobjSocat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & strPort & " pty,raw,echo=0,link=" & strMid) With {.UseShellExecute = False})
-        Gauges.Until(Function() IO.File.Exists(strPort) AndAlso IO.File.Exists(strMid), 5000)
+        mobjSocat = Gauges.PtyPair(strPort, strMid)
         Dim strLast As String = Nothing
         Pipe(strMid, strGaugePort, Function(l) l)
         Pipe(strGaugePort, strMid, Function(l)
@@ -237,10 +246,6 @@ Public Class Relay
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            mobjSocat.Kill()
-            mobjSocat.WaitForExit(2000)
-        Catch
-        End Try
+        Gauges.Kill(mobjSocat)
     End Sub
 End Class
