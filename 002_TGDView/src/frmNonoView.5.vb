@@ -1288,8 +1288,8 @@ SET_PARAM10:
                 GoTo SET_END
             End If
         End If
-' No doubling happens before ECT, so ECT shares the PRN ZERO bit. For 1020001, 1020002 and 1030100,
-' which send both commands, the bit ends up showing the ECT result only.
+' No doubling happens before ECT, so ECT shares the PRN ZERO bit. For the models that send both
+' commands, the bit ends up showing the ECT result only.
 SET_PARAM11:
         '===================
         '*************************************************************
@@ -1297,7 +1297,12 @@ SET_PARAM11:
         If udtSetting.intTGVer = &H1020001 Or _
                       udtSetting.intTGVer = &H2010000 Or _
                       udtSetting.intTGVer = &H1030100 Or _
-                      udtSetting.intTGVer = &H1020002 Then
+                      udtSetting.intTGVer = &H1020002 Or _
+ udtSetting.intTGVer = &H1020000 Or _
+ udtSetting.intTGVer = &H1020101 Or _
+ udtSetting.intTGVer = &H1020100 Or _
+ udtSetting.intTGVer = &H1030000 Or _
+ udtSetting.intTGVer = &H1030001 Then
             strReply = SendCommandSingle(intNo, "ECT")
             intflg = intflg Or intFlgBase
 
@@ -1339,6 +1344,7 @@ SET_PARAM11:
  udtSetting.intTGVer = &H1020101 Or _
  udtSetting.intTGVer = &H1020100 Or _
  udtSetting.intTGVer = &H1030000 Or _
+ udtSetting.intTGVer = &H1030100 Or _
  udtSetting.intTGVer = &H1030001 Then
             strReply = SendCommandSingle(intNo, "AVE")
             intflg = intflg Or intFlgBase
@@ -1387,6 +1393,7 @@ SET_PARAM11:
          udtSetting.intTGVer = &H1020101 Or _
          udtSetting.intTGVer = &H1020100 Or _
          udtSetting.intTGVer = &H1030000 Or _
+         udtSetting.intTGVer = &H1030100 Or _
          udtSetting.intTGVer = &H1030001 Then
 
             strReply = SendCommandSingle(intNo, "AVE USR GET")
@@ -1430,6 +1437,7 @@ SET_PARAM11:
         If udtSetting.intTGVer = &H1020100 Or _
                       udtSetting.intTGVer = &H1020101 Or _
 udtSetting.intTGVer = &H1030000 Or _
+udtSetting.intTGVer = &H1030100 Or _
 udtSetting.intTGVer = &H1030001 Then
             strReply = SendCommandSingle(intNo, "BPS")
             intflg = intflg Or intFlgBase

@@ -459,6 +459,8 @@ Continue_For:
 
         frmCommPort.LoadCommPort(System.IO.Ports.SerialPort.GetPortNames)
         If frmCommPort.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            ' 通信は全チャンネルともポート0で行う
+            ChangeCommPort(0, gastrCommPort(0))
             For intAddress = 0 To 3
                 ' Only addresses 0 to 2 are reassigned here; address 3 keeps its enabled state and
                 ' measure flag.

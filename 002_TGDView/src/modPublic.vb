@@ -779,7 +779,7 @@ Module modPublic
             ReDim Preserve intEndPoint(intFileCount)
             strAutoFileName(intFileCount) = strFileName
             intStartPoint(intFileCount) = intFileCount * cintMaxLogData
-            intEndPoint(intFileCount) = intStartPoint(intFileCount) + cintMaxLogData
+            intEndPoint(intFileCount) = intStartPoint(intFileCount) + cintMaxLogData - 1
             intFileCount = intFileCount + 1
             Return strFileName
         End Function
