@@ -434,7 +434,7 @@ Partial Class frmNonoView
         '
         'ttpGraphData
         '
-        Me.ttpGraphData.AutoPopDelay = 0
+        Me.ttpGraphData.AutoPopDelay = 32767
         Me.ttpGraphData.InitialDelay = 500
         Me.ttpGraphData.ReshowDelay = 100
         '

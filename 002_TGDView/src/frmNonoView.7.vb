@@ -175,8 +175,11 @@ HasError:
             Me.WindowState = CType(FormWindowState.Normal, System.Windows.Forms.FormWindowState)
 
         Else
-            ' A MaximumSize of 0 by 0 removes the size limit again.
+            ' A MaximumSize of 0 by 0 removes the size limit again. Mono also zeroes MinimumSize
+            ' then, so it is put back.
+            Dim objMinimumSize As System.Drawing.Size = Me.MinimumSize
             Me.MaximumSize = New System.Drawing.Size(0, 0)
+            Me.MinimumSize = objMinimumSize
             Me.MaximizeBox = True 'max   button  
         End If
 

@@ -712,6 +712,8 @@ Continue_For:
     End Sub
 
     Private Sub frmNonoView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' 表示2,3の大きさ(Monoではデザイナの最小サイズが拡大されない)
+        Me.MinimumSize = Me.Size
         DrawUnits(mudtGraphDatas.bytUnit, 0)
         DrawAllImages()
         viewTGForm()
