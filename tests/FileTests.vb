@@ -76,25 +76,19 @@ Public Class FileTests
                     StartIn(v)
                     Poll(v, 2)
                     Dim strTip As String = Point1(v)
-                    ' ログでないテキストは開けず、ログは空になる
-                    Assert.That(Press(v.mnuMenuFileOpen, Choose(strText), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts,
-                                [Is].EqualTo({"現データが廃棄されます。処理を続けますか？", "エラー。開けませんでした。"}))
+                    ' 途中で切れた付箋の行で読めないオートセーブ(読込エラー)、ログでないテキスト(ヘッダ不正)は開けず、ログは空になる
+                    Dim strTorn As String = IO.Path.Combine(mstrDir, "torn.txt")
+                    IO.File.WriteAllText(strTorn, IO.File.ReadAllText(gstrAutoSaveFileName) & "INS,1" & vbCrLf)
+                    For Each strBad As String In {strTorn, strText}
+                        Assert.That(Press(v.mnuMenuFileOpen, Choose(strBad), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts,
+                                    [Is].EqualTo({"現データが廃棄されます。処理を続けますか？", "エラー。開けませんでした。"}))
+                    Next
                     Assert.That(Point1(v), [Is].EqualTo("Point=1"))
                     ' 本物のオートセーブは読める(空なので廃棄の確認は出ない)
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(gstrAutoSaveFileName), Modals.Answer(DialogResult.OK)).Texts, [Is].EqualTo({"ロード完了"}))
                     Assert.That(Point1(v), [Is].EqualTo(strTip).And.Contains("1 : "))
                 End Sub)
         End Using
-    End Sub
-
-    <TestCase(False, "not a log", 1)>
-    <TestCase(True, "INS,1", cintInvalidPosition)>
-    Public Sub LoadFileAutoSaveFlagsWhatCannotBeOpened(ByVal blnHeader As Boolean, ByVal strLine As String, ByVal intResult As Integer)
-        ' ヘッダはプログラム自身に書かせる。途中で切れた付箋の行は読込エラー
-        gstrAutoSaveFileName = IO.Path.Combine(mstrDir, "NV.TXT")
-        If blnHeader Then SaveFile_AutoSave_Initialize(New GraphDatas(10))
-        IO.File.AppendAllText(gstrAutoSaveFileName, strLine & vbCrLf)
-        Assert.That(LoadFile_AutoSave(gstrAutoSaveFileName, New GraphDatas(10), New FusenDatas(10)), [Is].EqualTo(intResult))
     End Sub
 
     <Test>
@@ -180,6 +174,9 @@ Public Class FileTests
                     Dim strFirst As String = gstrAutoSaveFileName
                     Assert.That(Gauges.Until(Function() gstrAutoSaveFileName <> strFirst AndAlso DataLines(gstrAutoSaveFileName).Length >= 1, 5000), [Is].True)
                     Press(v.cmdStopMesure)
+                    ' 2つ目の部分の最初の点に付箋
+                    Enumerable.Range(0, v.picGraph.Width).First(Function(x) GraphTip(v, x).StartsWith("Point=" & cintMaxLogData & vbCrLf))
+                    Press(v.mnuFusenInput, Memo("part 2"))
                     ' いいえ: 何も保存しない。全て上書き: 以降は聞かずに全部保存
                     objWatch.Start()
                     Dim objModals As Modals = Press(v.mnuMenuFileSave, Choose(strFile), Modals.Answer(DialogResult.Yes), fncAnswer(Function(b) b.cmdNo))
@@ -189,11 +186,12 @@ Public Class FileTests
                     Assert.That(objModals.Texts.Last(), [Is].EqualTo("セーブ完了"))
                     Dim strAsk As String = "log000.nnvが既に存在します。" & vbCrLf & "上書きしてもよろしいですか？"
                     Assert.That(lstAsked, [Is].EqualTo({strAsk, strAsk}))
-                    ' 各部分はそのオートセーブファイルの測定値を持つ
+                    ' 各部分はそのオートセーブファイルの測定値と付箋を持つ
                     For intI As Integer = 0 To 1
-                        Dim objPart As New GraphDatas(10)
-                        Assert.That(LoadLogFile(astrParts(intI), objPart, New FusenDatas(10)), [Is].True)
-                        Assert.That({objPart.intStartX, objPart.intNumber}, [Is].EqualTo({intI * cintMaxLogData, DataLines(If(intI = 0, strFirst, gstrAutoSaveFileName)).Length}))
+                        Dim objPart As New GraphDatas(10), objNotes As New FusenDatas(10)
+                        Assert.That(LoadLogFile(astrParts(intI), objPart, objNotes), [Is].True)
+                        Assert.That({objPart.intStartX, objPart.intNumber, objNotes.IsSaveMemoCount(cintMaxLogData, cintMaxLogData)},
+                                    [Is].EqualTo({intI * cintMaxLogData, DataLines(If(intI = 0, strFirst, gstrAutoSaveFileName)).Length, intI}))
                     Next
                 End Sub)
         End Using

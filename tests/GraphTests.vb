@@ -177,6 +177,36 @@ Public Class GraphTests
         End Using
     End Sub
 
+    ''' <summary>表示切替 0→1→2→3→0→1→2: 表示2,3は読み込んだときの画面の大きさになり、プログラムは続く</summary>
+    <Test>
+    Public Sub ViewChangeKeepsTheWindowSize()
+        RunMain(cstrNoPort, 1,
+            Sub(v)
+                Dim objSize As Size = v.Size
+                For intPress As Integer = 1 To 6
+                    Press(v.cmdViewMode)
+                    If intPress Mod 4 >= 2 Then Assert.That(v.Size, [Is].EqualTo(objSize), "view " & intPress Mod 4)
+                Next
+            End Sub)
+    End Sub
+
+    ''' <summary>グラフに止めたポインタに、0.5秒後その点の文字のツールチップが出る</summary>
+    <Test>
+    Public Sub GraphTooltipShowsThePointText()
+        RunMain(cstrNoPort, 1,
+            Sub(v)
+                ' Xvfb には窓の管理がなく画面が選ばれないので、選ばれた画面の代わりに常に出させる
+                v.ttpGraphData.ShowAlways = True
+                Mouse(v.picGraph, 10, v.picGraph.Height \ 2)
+                GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(v.picGraph, {EventArgs.Empty})
+                Gauges.Until(Function() False, 1000)
+                ' Mono のツールチップの窓
+                Dim objTip As Control = CType(GetType(ToolTip).GetField("tooltip_window", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(v.ttpGraphData), Control)
+                Assert.That(objTip.Visible, [Is].True)
+                Assert.That(objTip.Text, [Is].EqualTo(v.ttpGraphData.GetToolTip(v.picGraph)).And.StartsWith("Point="))
+            End Sub)
+    End Sub
+
     ' --- 規則 ---
 
     ''' <summary>ズーム段階: 右端の点 = 表示点数 x 1点あたりのサンプル数。行ごとに最後の押下の分岐が違う(* = □)</summary>

@@ -46,6 +46,7 @@ Public Class Gauges
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Kill(mobjStub, mobjSocat)
+        IO.Directory.Delete(IO.Path.GetDirectoryName(strPort), True)
     End Sub
 
     ''' <summary>socat で擬似端末の対を作り、両端のリンクができるまで待つ</summary>

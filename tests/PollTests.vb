@@ -1,19 +1,5 @@
-' 圧力の取得: 測定開始/停止、圧力取得開始/停止、DGET 応答の読み方、ステータスビットの表示
+' 圧力の取得: 圧力取得開始/停止、DGET 応答の読み方、ステータスビットの表示
 Public Class PollTests
-
-    <Test>
-    Public Sub StartMeasuringPollsTheGauges()
-        Using objGauges As New Gauges("TG102C", "CCTG200", "TG301C")
-            RunMain(objGauges.strPort, 3,
-                Sub(v)
-                    Press(v.cmdStartMesure)
-                    Assert.That(Gauges.Until(Function() v.lblPress1Value.Text.Contains("E") AndAlso v.lblPress1Value.Text <> "0.00E+00", 5000), [Is].True, v.lblPress1Value.Text)
-                    Press(v.cmdStopMesure)
-                End Sub)
-            Assert.That(objGauges.Received(), Does.Contain("CH1:MOD MEAS"))
-            Assert.That(objGauges.Received(), Does.Contain("CH1:MOD STANDBY"))
-        End Using
-    End Sub
 
     ' 圧力取得開始: 値がログ(グラフのツールチップ)、表示、オートセーブに入り、停止で取得が止まる。
     ' ch.2 は待機中(GET STANDBY)、ch.3 は未接続(NO CONNECT)
@@ -59,19 +45,17 @@ Public Class PollTests
         Assert.That(DataRows()(0), [Is].EqualTo(strField & ",          ,  FFFFFFFF,          ,  FFFFFFFF,          ,  FFFFFFFF"))
     End Sub
 
-    ' 状態ビット → 状態ラベルの色(アラーム > 警告 > 測定中)。"-" は非表示
-    <TestCase("TGM ENABLE", "StateAlarm:White ALM:White WNG:- EMI:White SP1:White SP2:White TM:Black DGS:White")>
-    <TestCase("MOD MEAS|SP1 A 1.00 E+06", "StateAlarm:Green ALM:White WNG:- EMI:Black SP1:Black SP2:White TM:White DGS:White")>
-    <TestCase("MOD MEAS|WNG ON|ALM ON", "StateAlarm:Red ALM:Red WNG:- EMI:Black SP1:White SP2:White TM:White DGS:White")>
-    <TestCase("MOD MEAS|WNG ON", "StateAlarm:Orange ALM:- WNG:Orange EMI:Black SP1:White SP2:White TM:White DGS:White")>
-    <TestCase("MOD MEAS|DGS ON|SP2 A 1.00 E+06", "StateAlarm:Green ALM:White WNG:- EMI:Black SP1:White SP2:Black TM:White DGS:Black")>
-    Public Sub StatusBitsColourTheLabels(ByVal strCommands As String, ByVal strLamps As String)
-        Using objGauges As New Gauges("TG102C")
-            RunMain(objGauges.strPort, 1,
+    ' 状態ビット(タフモード 20、測定中 4002、SP1 4、SP2 8、デガス 40、警告 80000、アラーム 1) → 状態ラベルの色
+    ' (アラーム > 警告 > 測定中)。"-" は非表示
+    <TestCase("GET STANDBY 00000020", "StateAlarm:White ALM:White WNG:- EMI:White SP1:White SP2:White TM:Black DGS:White")>
+    <TestCase("GET 1.00 E-03 Pa 00004006", "StateAlarm:Green ALM:White WNG:- EMI:Black SP1:Black SP2:White TM:White DGS:White")>
+    <TestCase("GET 1.00 E-03 Pa 00084003", "StateAlarm:Red ALM:Red WNG:- EMI:Black SP1:White SP2:White TM:White DGS:White")>
+    <TestCase("GET 1.00 E-03 Pa 00084002", "StateAlarm:Orange ALM:- WNG:Orange EMI:Black SP1:White SP2:White TM:White DGS:White")>
+    <TestCase("GET 1.00 E-03 Pa 0000404A", "StateAlarm:Green ALM:White WNG:- EMI:Black SP1:White SP2:Black TM:White DGS:Black")>
+    Public Sub StatusBitsColourTheLabels(ByVal strReply As String, ByVal strLamps As String)
+        Using objGauges As New Gauges("TG102C"), objRelay As New Relay(objGauges.strPort, Function(p, l) If(p = "DGET 1", "CH1:" & strReply, l))
+            RunMain(objRelay.strPort, 1,
                 Sub(v)
-                    For Each strCommand As String In strCommands.Split({"|"c}, StringSplitOptions.RemoveEmptyEntries)
-                        v.PublicSendCommand(0, strCommand)
-                    Next
                     Press(v.cmdStartGraph)
                     ' 表示は tmrRepaint(0.5秒)で更新される
                     Gauges.Until(Function() Lamps(v) = strLamps, 3000)

@@ -1,7 +1,7 @@
 ' Viewer設定(ポート、チャンネル、周期)、コマンドラインの周期、終了
 Public Class PortTests
 
-    ' 機器No.1 に選んだポート、チャンネル 1 と 3、周期 2 秒で取得し、設定に残る
+    ' 機器No.1 に選んだポート(CHANNEL1 なしでも全チャンネルがこのポート)、チャンネル 2 と 3、周期 2 秒で取得し、設定に残る
     <Test>
     Public Sub PortDialogChoicesAreUsedAndKept()
         Dim strLink As String = "/dev/ttyUSB" & Process.GetCurrentProcess().Id
@@ -14,23 +14,23 @@ Public Class PortTests
                             Sub(f)
                                 Dim objDialog = CType(f, TGDView.frmCommPort)
                                 objDialog.cboNo1Port.SelectedItem = strLink
-                                objDialog.cbChannel2.Checked = False
+                                objDialog.cbChannel1.Checked = False
                                 objDialog.nudTimer.Value = 2
                                 objDialog.cmdOK.PerformClick()
                             End Sub)
-                        Assert.That(v.lstDataNo.SelectedIndices.Cast(Of Integer)(), [Is].EqualTo({0, 2}))
-                        Assert.That(PollGap(v, objGauges), [Is].InRange(1.6, 2.8))
+                        Assert.That(v.lstDataNo.SelectedIndices.Cast(Of Integer)(), [Is].EqualTo({1, 2}))
+                        Assert.That(PollGap(v, objGauges, "DGET 2"), [Is].InRange(1.6, 2.8))
                         Press(v.cmdStopGraph)
                     End Sub)
             Finally
                 IO.File.Delete(strLink)
             End Try
-            Assert.That(objGauges.Received().Where(Function(l) l.StartsWith("DGET")).Distinct(), [Is].EquivalentTo({"DGET 1", "DGET 3"}))
+            Assert.That(objGauges.Received().Where(Function(l) l.StartsWith("DGET")).Distinct(), [Is].EquivalentTo({"DGET 2", "DGET 3"}))
         End Using
         Dim objSettings = TGDView.My.MySettings.Default
         objSettings.Reload()
         Assert.That({objSettings.strCommPort01, objSettings.TGChannel1, objSettings.TGChannel2, objSettings.TGChannel3, objSettings.intPressTimer},
-                    [Is].EqualTo({strLink, 1, 0, 1, 2000}))
+                    [Is].EqualTo({strLink, 0, 1, 1, 2000}))
     End Sub
 
     ' TGDView.exe <ミリ秒>: 正の数だけが周期になる(設定は 1000)
@@ -62,11 +62,11 @@ Public Class PortTests
         End Using
     End Sub
 
-    ' 圧力取得開始を押してから、最初の(すぐ行う)取得の次の DGET 1 までの秒数
-    Private Shared Function PollGap(ByVal v As TGDView.frmNonoView, ByVal objGauges As Gauges) As Double
+    ' 圧力取得開始を押してから、最初の(すぐ行う)取得の次の DGET(既定は ch.1)までの秒数
+    Private Shared Function PollGap(ByVal v As TGDView.frmNonoView, ByVal objGauges As Gauges, Optional ByVal strPoll As String = "DGET 1") As Double
         Press(v.cmdStartGraph)
         Dim objWatch As Stopwatch = Stopwatch.StartNew()
-        Gauges.Until(Function() objGauges.Received().Count(Function(l) l = "DGET 1") >= 2, 4000)
+        Gauges.Until(Function() objGauges.Received().Count(Function(l) l = strPoll) >= 2, 4000)
         Return objWatch.Elapsed.TotalSeconds
     End Function
 

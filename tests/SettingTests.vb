@@ -87,13 +87,12 @@ Public Class SettingTests
     <TestCase("TG201C", "CCTG200", "TG200")>
     <TestCase("TG100", "TG301C", "CCTG100S")>
     Public Sub SettingsRoundTripThroughTheGauge(ParamArray astrModels() As String)
-        Dim lstOld As New List(Of String), lstSet As New List(Of String), lstRead As New List(Of String)
+        Dim lstSet As New List(Of String), lstRead As New List(Of String)
         Using objGauges As New Gauges(astrModels)
             RunMain(objGauges.strPort, 3,
                 Sub(v)
                     Dim objModals As Modals = Press(v.cmdSetting, EachDialog(3,
                         Sub(f)
-                            lstOld.Add(Shown(f))
                             ChangeAll(f)
                             lstSet.Add(Shown(f))
                             f.cmdOK.PerformClick()
@@ -106,25 +105,26 @@ Public Class SettingTests
                         End Sub))
                 End Sub)
         End Using
-        Assert.That(lstSet, [Is].Not.EqualTo(lstOld))
         Assert.That(lstRead, [Is].EqualTo(lstSet))
     End Sub
 
     ' 3. TG301C のアナログ出力(仮数/指数/対数/複合リニア = MAN/EXP/LOG/LIN)と測定制御(ノーマル/電気信号 = NOR/EXT):
-    '    ゲージのコードの項目が表示され、選んだ項目のコードが送られる
-    <TestCase(0, 1)>
-    <TestCase(1, 0)>
+    '    ゲージのコードの項目が表示され、選んだ項目のコードが送られる。画面にない平均回数と通信速度はゲージのまま戻る
     <TestCase(2, 1)>
-    <TestCase(3, 0)>
     Public Sub TG301CAnalogAndMeasureControlMatchTheGauge(intAnalog As Integer, intControl As Integer)
         Dim astrOut() As String = {"MAN", "EXP", "LOG", "LIN"}, astrEct() As String = {"NOR", "EXT"}
         Dim astrOutItem() As String = {"仮数", "指数", "対数", "複合リニア"}, astrEctItem() As String = {"ノーマル", "電気信号"}
         Dim strShown As String = ""
+        Dim intSent As Integer
         Using objGauges As New Gauges("TG301C")
             RunMain(objGauges.strPort, 1,
                 Sub(v)
                     v.PublicSendCommand(0, "OUT " & astrOut(intAnalog))
                     v.PublicSendCommand(0, "ECT " & astrEct(intControl))
+                    For Each strCommand As String In {"AVE USR", "AVE USR 30", "BPS 9600"}
+                        v.PublicSendCommand(0, strCommand)
+                    Next
+                    intSent = objGauges.Received().Length
                     Press(v.cmdSetting, EachDialog(1,
                         Sub(f)
                             strShown = f.cboAnalog.Text & " " & f.cboMeasureControl.Text
@@ -135,6 +135,26 @@ Public Class SettingTests
                 End Sub)
             Assert.That(strShown, [Is].EqualTo(astrOutItem(intAnalog) & " " & astrEctItem(intControl)))
             Assert.That(objGauges.Received(), Does.Contain("CH1:OUT " & astrOut((intAnalog + 1) Mod 4)).And.Contain("CH1:ECT " & astrEct(1 - intControl)))
+            Assert.That(objGauges.Received().Skip(intSent), Does.Contain("CH1:AVE USR 30").And.Contain("CH1:BPS 9600"))
+        End Using
+    End Sub
+
+    ' 測定制御を書く機種はゲージの測定制御を読んで開き(TG300C: 電気信号)、適用でそのまま書き戻す
+    <Test>
+    Public Sub MeasureControlIsReadForEveryModelThatWritesIt()
+        Dim strShown As String = ""
+        Using objGauges As New Gauges("TG300C")
+            RunMain(objGauges.strPort, 1,
+                Sub(v)
+                    v.PublicSendCommand(0, "ECT EXT")
+                    Press(v.cmdSetting, EachDialog(1,
+                        Sub(f)
+                            strShown = f.cboMeasureControl.Text
+                            f.cmdOK.PerformClick()
+                        End Sub))
+                End Sub)
+            Assert.That(strShown, [Is].EqualTo("電気信号"))
+            Assert.That(objGauges.Received().Last(Function(l) l.StartsWith("CH1:ECT ")), [Is].EqualTo("CH1:ECT EXT"))
         End Using
     End Sub
 

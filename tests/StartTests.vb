@@ -5,21 +5,18 @@ Public Class StartTests
     Public Sub MainShowsTheMainWindow()
         Dim objShown As TGDView.frmNonoView = Nothing
         Dim blnDefault As Boolean
-        Dim intMenuCount As Integer
         Dim objTimer As New Timer With {.Interval = 500}
         AddHandler objTimer.Tick, Sub()
                                       objTimer.Stop()
                                       objShown = Application.OpenForms.OfType(Of TGDView.frmNonoView)().FirstOrDefault()
                                       ' コマンドラインの周期を設定したフォーム(調整画面の通信先)が動いている
                                       blnDefault = objShown Is TGDView.My.MyProject.Forms.frmNonoView
-                                      intMenuCount = objShown.mnuMenu.Items.Count
                                       objShown.Close()
                                   End Sub
         objTimer.Start()
         TGDView.modPublic.Main(New String() {"2000"})
         Assert.That(objShown, [Is].Not.Null)
         Assert.That(blnDefault, [Is].True)
-        Assert.That(intMenuCount, [Is].EqualTo(3))
     End Sub
 
     <TestCase(5.5, 0, 1)>

@@ -8,7 +8,6 @@
 '   model: TG100 TG101 TG102S TG102C TG200 TG200C TG200P TG201C TG201P TG300C TG300P TG301C
 '          CCTG100S CCTG200 or none (missing = none: the channel answers "CH<n>:NO CONNECT").
 ' Stdout: one line per line received ("< CH1:MOD MEAS") and per line sent ("> CH1:MOD MEAS").
-' Extra test hooks (not in TGDView): "CHn:ALM ON|OFF" and "CHn:WNG ON|OFF" set status 0x1 / 0x80000.
 Module Program
     ' model -> VER tokens 1 and 3 ("VER <tok1> TG <tok3> v1.00"), which TGDView maps to intTGVer
     ReadOnly Models As New Dictionary(Of String, String())(StringComparer.OrdinalIgnoreCase) From {
@@ -35,15 +34,10 @@ Module Program
         Next
         Dim so As New StreamWriter(Console.OpenStandardOutput(), New UTF8Encoding(False)) With {.AutoFlush = True}
         Console.SetOut(so)
-        Try
-            Dim sp As New SerialPort(args(0), 38400, Parity.None, 8, StopBits.One) With {.Handshake = Handshake.None}
-            sp.Open()
-            Port = sp.BaseStream
-        Catch ex As Exception
-            ' Mono's SerialPort cannot open a pty without the LD_PRELOAD shim: fall back to the plain file.
-            Console.WriteLine("# SerialPort.Open failed (" & ex.Message & "); using FileStream")
-            Port = New FileStream(args(0), FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
-        End Try
+        ' Mono's SerialPort opens a pty only with the LD_PRELOAD shim (stubs/ptyshim.c).
+        Dim sp As New SerialPort(args(0), 38400, Parity.None, 8, StopBits.One) With {.Handshake = Handshake.None}
+        sp.Open()
+        Port = sp.BaseStream
         Console.WriteLine("# GaugeStub on " & args(0) & ": " &
                           String.Join(" ", Enumerable.Range(1, 3).Select(Function(c) "CH" & c & "=" & If(Gauges(c) Is Nothing, "none", Gauges(c).Model))))
         Dim buf(1023) As Byte, line As New StringBuilder()
@@ -101,8 +95,7 @@ Class Gauge
     ReadOnly V As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
         {"GAS", "N2"}, {"AEM", "ON"}, {"EMI", "AUTO"}, {"OUT", "LOG"}, {"AGL", "0"}, {"ITV", "0"}, {"APN", "0"},
         {"STY", "COMBI"}, {"ECT", "NOR"}, {"AVE", "NORMAL"}, {"BPS", "38400"}, {"DCT", "OFF"}, {"MSS", "MEAS"},
-        {"EXO", "1 2 3 4"}, {"EXOL", "0 1 0 0 0"}, {"DGS", "OFF"}, {"COMB", "0 0"}, {"SP1FIL", "ON"}, {"SP2FIL", "ON"},
-        {"ALM", "OFF"}, {"WNG", "OFF"}}
+        {"EXO", "1 2 3 4"}, {"EXOL", "0 1 0 0 0"}, {"DGS", "OFF"}, {"COMB", "0 0"}, {"SP1FIL", "ON"}, {"SP2FIL", "ON"}}
     Dim Meas As Boolean, T0 As Date, Tau As Double, Unit As Integer, TgmTemp As Integer = 500, TgmOn As Boolean
     Dim Sp As Double() = {0.001, 0.002, 0.01, 0.02}     ' SP1 A, SP1 R, SP2 A, SP2 R in Pa
     Dim Ion As Double = 1, Pir As Double = 1, Name As String = "", AveUsr As Integer = 50
@@ -141,8 +134,6 @@ Class Gauge
         If Meas AndAlso p <= Sp(2) Then s = s Or &H8
         If TgmOn Then s = s Or &H20
         If V("DGS").ToUpperInvariant() = "ON" Then s = s Or &H40
-        If V("ALM").ToUpperInvariant() = "ON" Then s = s Or &H1
-        If V("WNG").ToUpperInvariant() = "ON" Then s = s Or &H80000
         Return s
     End Function
 
