@@ -429,7 +429,7 @@ Public Class frmAdjustTG102CS
         Dim strResult As String
         ' Adjustment requires blnIsEmission. The device index here comes from cboNo rather than
         ' _intNo.
-        If gaudtSetting(Integer.Parse(cboNo.Text) - 1).blnIsEmission = False Then
+        If IsNumeric(cboNo.Text) AndAlso gaudtSetting(Integer.Parse(cboNo.Text) - 1).blnIsEmission = False Then
             MsgBox("測定停止中は調整を行うことができません。" & vbNewLine & "測定開始ボタンを押した後、圧力取得停止ボタンを押して" & vbNewLine & "測定（圧力取得停止）状態にしてから行って下さい")
             Exit Sub
         End If
@@ -477,6 +477,10 @@ Public Class frmAdjustTG102CS
     Private Sub cmdZeroOffset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdZeroOffset.Click
         Dim strComArray() As String
         Dim strResult As String
+        If IsNumeric(cboNo.Text) = False Then
+            MsgBox("送信先が不明です。")
+            Exit Sub
+        End If
         If gaudtSetting(Integer.Parse(cboNo.Text) - 1).blnIsEmission = False Then
             MsgBox("測定停止中は調整を行うことができません。" & vbNewLine & "測定開始ボタンを押した後、圧力取得停止ボタンを押して" & vbNewLine & "測定（圧力取得停止）状態にしてから行って下さい")
             Exit Sub
