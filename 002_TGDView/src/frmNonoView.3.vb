@@ -111,7 +111,7 @@ Partial Public Class frmNonoView
 				Case 1
 					' With intIncreaseX of 1, intStartX of 0 and mintMaxGraphData of 100, the
 					' labels read 0, 10, ... 100.
-					strDrawText = CStr((i * (mintMaxGraphData / 10) * mudtGraphDatas.intIncreaseX + mudtGraphDatas.intStartX) * gintPressTimer)
+					strDrawText = CStr((i * (mintMaxGraphData / 10) * mudtGraphDatas.intIncreaseX + mudtGraphDatas.intStartX) * gintPressTimer / 1000)
 				Case Else
 					strDrawText = CStr(i * (mintMaxGraphData / 10) * mudtGraphDatas.intIncreaseX + mudtGraphDatas.intStartX)
 			End Select
@@ -582,6 +582,7 @@ Partial Public Class frmNonoView
 			End If
 		Next
 
+		g.Dispose()
 		picGraph.Refresh()
 
 	End Sub
@@ -762,6 +763,7 @@ L0:
 			' failing Close jumps to L0, and the loop goes on.
 			If (intPortNo < 0 Or intPortNo = i) AndAlso mamscPort(i).IsOpen Then mamscPort(i).Close()
 L0:
+			On Error GoTo -1
 		Next
 
 	End Sub
