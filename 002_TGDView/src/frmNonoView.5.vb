@@ -196,8 +196,9 @@ Partial Public Class frmNonoView
                 End If
             End If
         Else
-            ' MOD has no bit of its own. An empty MOD reply ends the read while the mask is still
-            ' 0, so a caller can get 0 although nothing past the version was read.
+            ' MOD has no bit of its own. An empty MOD reply ends the read with the PRS UNIT bit
+            ' set, because nothing past the version was read.
+            intflg = intflg Or intFlgBase
             GoTo SET_END
         End If
 
@@ -537,21 +538,20 @@ SET_PARAM5:
 
         End If
 
-        ' In the test below, And binds before Or, so the bytGas = 5 condition applies only to
-        ' 1030100. The other six listed versions send GAS IUSR whatever gas is set. The PI test
-        ' further down wraps its Or chain in parentheses, so there every listed version needs USR.
+        ' In the test below, the Or chain is wrapped in parentheses, so every listed version needs
+        ' USR, as in the PI test further down.
         intFlgBase = intFlgBase * 2
 
         '*************************************************************
         'LIらしい
         '*************************************************************
-        If udtSetting.intTGVer = &H1010200 Or _
+        If (udtSetting.intTGVer = &H1010200 Or _
  udtSetting.intTGVer = &H1010201 Or _
  udtSetting.intTGVer = &H1020001 Or _
  udtSetting.intTGVer = &H1020000 Or _
  udtSetting.intTGVer = &H1020100 Or _
  udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030100 And _
+ udtSetting.intTGVer = &H1030100) And _
  udtSetting.bytGas = 5 Then
 
             'GAS(GASコマンド発行)
@@ -1214,15 +1214,15 @@ SET_PARAM9:
 
             strTemp2 = SendCommandTriple(intNo, "config 27", 2)
             intflg = intflg Or intFlgBase
-            ' Here NG: is tested on the second line rather than the first, and the whole second
-            ' line is converted, so that line must contain the number alone.
-            strSplit = Split(strTemp2(1), " ")
+            ' NG: is tested on the first line, and the value is the first token of the second line.
+            strSplit = Split(strTemp2(0), " ")
             If Len(strTemp2(0)) > 0 Then
                 '返事が有る
                 '1個目が"NG:"でない
                 If UCase(strSplit(0)) <> "NG:" Then
                     '2個目にある
-                    udtSetting.dblFullScaleAdjust = strTemp2(1)
+                    strSplit = Split(strTemp2(1), " ")
+                    udtSetting.dblFullScaleAdjust = strSplit(0)
                     intflg = intflg And Not intFlgBase
                 End If
             Else
@@ -1511,11 +1511,12 @@ udtSetting.intTGVer = &H1030001 Then
 
                         End If
 
+                        sngTemp = 0
                         For intTemp = 10 To 16
-                            If strTemp = strSplit(intTemp) Then
+                            If intTemp < UBound(strSplit) AndAlso strTemp = strSplit(intTemp) Then
                                 '同じた
                                 sngTemp = strSplit(intTemp + 1)
-                                If strSplit(intTemp + 2) = "E-03" Then
+                                If intTemp + 2 <= UBound(strSplit) AndAlso strSplit(intTemp + 2) = "E-03" Then
                                     sngTemp = sngTemp / 10
                                 End If
                                 Exit For
