@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
+Imports System.Globalization
 Partial Public Class frmNonoView
     Inherits System.Windows.Forms.Form
 
@@ -65,8 +66,8 @@ Partial Public Class frmNonoView
                 ' text.
                 strResponse = SendCommandSingle(intNo, "TGM " & CStr(udtSetting.shtToughModeTemp))
             End If
+            If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
-        If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         intMask = intMask * 2
         'set setpoints
         If udtSetting.dblSP1AtackPoint <= udtSetting.dblSP1ReleasePoint Then
@@ -77,81 +78,81 @@ Partial Public Class frmNonoView
                 'If SP1 attack point is not above the old release point - set attack point prior to release point
                 If udtSetting.dblSP1AtackPoint <= gaudtSetting(intNo).dbloldSP1ReleasePoint Then
                     'Set the Attack point before Release 
-                    strResponse = SendCommandSingle(intNo, "SP1 A " & Format(udtSetting.dblSP1AtackPoint, "0.00E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP1 A " & udtSetting.dblSP1AtackPoint.ToString("0.00E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "NG:") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                     'set the setpoint release after attack
-                    strResponse = SendCommandSingle(intNo, "SP1 R " & Format(udtSetting.dblSP1ReleasePoint, "0.00E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP1 R " & udtSetting.dblSP1ReleasePoint.ToString("0.00E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "NG:") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                 Else
                     'ok safe to create setpoint release before setpoint attack
-                    strResponse = SendCommandSingle(intNo, "SP1 R " & Format(udtSetting.dblSP1ReleasePoint, "0.00E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP1 R " & udtSetting.dblSP1ReleasePoint.ToString("0.00E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "NG:") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                     'set the setpoint attack after release
-                    strResponse = SendCommandSingle(intNo, "SP1 A " & Format(udtSetting.dblSP1AtackPoint, "0.00E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP1 A " & udtSetting.dblSP1AtackPoint.ToString("0.00E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "NG:") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                 End If
             Else
                 'If SP1 attack point is not above the old release point - set attack point prior to release point
                 If udtSetting.dblSP1AtackPoint <= gaudtSetting(intNo).dbloldSP1ReleasePoint Then
                     'Set the attack point before release
-                    strResponse = SendCommandSingle(intNo, "SP1 A " & Format(udtSetting.dblSP1AtackPoint, "0.00 E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP1 A " & udtSetting.dblSP1AtackPoint.ToString("0.00 E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                     'set the release point after the attack point
-                    strResponse = SendCommandSingle(intNo, "SP1 R " & Format(udtSetting.dblSP1ReleasePoint, "0.00 E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP1 R " & udtSetting.dblSP1ReleasePoint.ToString("0.00 E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                 Else
                     'ok safe to create setpoint release before setpoint attack
-                    strResponse = SendCommandSingle(intNo, "SP1 R " & Format(udtSetting.dblSP1ReleasePoint, "0.00 E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP1 R " & udtSetting.dblSP1ReleasePoint.ToString("0.00 E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                     'set the setpoint attack after release
-                    strResponse = SendCommandSingle(intNo, "SP1 A " & Format(udtSetting.dblSP1AtackPoint, "0.00 E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP1 A " & udtSetting.dblSP1AtackPoint.ToString("0.00 E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                 End If
             End If
         Else
             intRetval = intRetval Or intMask
-            intMask = intMask * 2
         End If
+        intMask = intMask * 2
         If udtSetting.dblSP2AtackPoint <= udtSetting.dblSP2ReleasePoint Then
             If udtSetting.intTGVer = 33685504 Or udtSetting.intTGVer = 16974080 Then
                 'If SP2 attack point is not above the old release point - set attack point prior to release point
                 If udtSetting.dblSP2AtackPoint <= gaudtSetting(intNo).dbloldSP2ReleasePoint Then
                     'Set attack point before release point
-                    strResponse = SendCommandSingle(intNo, "SP2 A " & Format(udtSetting.dblSP2AtackPoint, "0.00E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP2 A " & udtSetting.dblSP2AtackPoint.ToString("0.00E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "NG:") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                     'set release point after attack point
-                    strResponse = SendCommandSingle(intNo, "SP2 R " & Format(udtSetting.dblSP2ReleasePoint, "0.00E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP2 R " & udtSetting.dblSP2ReleasePoint.ToString("0.00E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "NG:") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                 Else
                     'Set release point before attack point
-                    strResponse = SendCommandSingle(intNo, "SP2 R " & Format(udtSetting.dblSP2ReleasePoint, "0.00E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP2 R " & udtSetting.dblSP2ReleasePoint.ToString("0.00E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "NG:") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                     'set sp2 attack point 
-                    strResponse = SendCommandSingle(intNo, "SP2 A " & Format(udtSetting.dblSP2AtackPoint, "0.00E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP2 A " & udtSetting.dblSP2AtackPoint.ToString("0.00E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "NG:") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                 End If
             Else
                 'If SP2 attack point is not above the old release point - set attack point prior to release point
                 If udtSetting.dblSP2AtackPoint <= gaudtSetting(intNo).dbloldSP2ReleasePoint Then
                     'set Attack point before release point
-                    strResponse = SendCommandSingle(intNo, "SP2 A " & Format(udtSetting.dblSP2AtackPoint, "0.00 E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP2 A " & udtSetting.dblSP2AtackPoint.ToString("0.00 E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                     'set release point after attack point
-                    strResponse = SendCommandSingle(intNo, "SP2 R " & Format(udtSetting.dblSP2ReleasePoint, "0.00 E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP2 R " & udtSetting.dblSP2ReleasePoint.ToString("0.00 E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                 Else
                     'Set release point before attack point
-                    strResponse = SendCommandSingle(intNo, "SP2 R " & Format(udtSetting.dblSP2ReleasePoint, "0.00 E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP2 R " & udtSetting.dblSP2ReleasePoint.ToString("0.00 E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                     'set attack point after release point
-                    strResponse = SendCommandSingle(intNo, "SP2 A " & Format(udtSetting.dblSP2AtackPoint, "0.00 E+00"))
+                    strResponse = SendCommandSingle(intNo, "SP2 A " & udtSetting.dblSP2AtackPoint.ToString("0.00 E+00", CultureInfo.InvariantCulture))
                     If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
                 End If
             End If
         Else
             intRetval = intRetval Or intMask
-            intMask = intMask * 2
         End If
+        intMask = intMask * 2
         ' Gas is set only for the listed models. A gas code outside 0 to 3 keeps the "ERROR"
         ' preset, so it is counted as rejected.
         If udtSetting.intTGVer = 16843264 Or udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908290 Or udtSetting.intTGVer = 16908288 Or udtSetting.intTGVer = 16908545 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Or udtSetting.intTGVer = 16973825 Then
@@ -173,14 +174,14 @@ Partial Public Class frmNonoView
         ' and 0.25 becomes ".25", with no leading zero.
         If (udtSetting.intTGVer = 16843264 Or udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908288 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080) AndAlso udtSetting.bytGas = 3 Then
             'set ProgUsrGas
-            strResponse = SendCommandSingle(intNo, "GAS IUSR " & Format(udtSetting.dblIon, "#.##"))
+            strResponse = SendCommandSingle(intNo, "GAS IUSR " & udtSetting.dblIon.ToString("#.##", CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
         ' Same rule for the Pirani factor, on a slightly different list of models.
         If (udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908290 Or udtSetting.intTGVer = 16908545 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Or udtSetting.intTGVer = 16973825) AndAlso udtSetting.bytGas = 3 Then
             'set ProgUsrPirGas
-            strResponse = SendCommandSingle(intNo, "GAS PUSR " & Format(udtSetting.dblPirani, "#.##"))
+            strResponse = SendCommandSingle(intNo, "GAS PUSR " & udtSetting.dblPirani.ToString("#.##", CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
@@ -204,6 +205,7 @@ Partial Public Class frmNonoView
                 Case Else
                     'do nothing
             End Select
+            If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         Else
             ' These models take EMI instead, where 0 means automatic and any other value is sent
             ' as a number.
@@ -214,9 +216,9 @@ Partial Public Class frmNonoView
                 Else
                     strResponse = SendCommandSingle(intNo, "EMI " & CStr(udtSetting.shtEmission))
                 End If
+                If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
             End If
         End If
-        If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         intMask = intMask * 2
         'set Analog
         strResponse = "ERROR"
@@ -349,20 +351,20 @@ Partial Public Class frmNonoView
         'set combination fullscale
         If udtSetting.intTGVer = 33685504 Then
             strResponse = "NG:"
-            ' CStr writes the value with the current culture's number format.
-            strResponse = SendCommandSingle(intNo, "config 81 " & CStr(udtSetting.dblCombiLinFullscale))
+            ' The value is written with the invariant number format.
+            strResponse = SendCommandSingle(intNo, "config 81 " & udtSetting.dblCombiLinFullscale.ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "NG:") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
         If udtSetting.intTGVer = 33685504 Then
             strResponse = "NG:"
-            strResponse = SendCommandSingle(intNo, "config 82 " & CStr(udtSetting.dblCombiLogParameter))
+            strResponse = SendCommandSingle(intNo, "config 82 " & udtSetting.dblCombiLogParameter.ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "NG:") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
         If udtSetting.intTGVer = 33685504 Then
             strResponse = "NG:"
-            strResponse = SendCommandSingle(intNo, "config 83 " & CStr(udtSetting.dblCombiLogmultiplier))
+            strResponse = SendCommandSingle(intNo, "config 83 " & udtSetting.dblCombiLogmultiplier.ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "NG:") > 0 Then intRetval = intRetval Or intMask
 
         End If
@@ -404,14 +406,14 @@ Partial Public Class frmNonoView
             If udtSetting.bytAverageNumberIndex = 4 Then
                 strResponse = "ERROR"
                 strResponse = SendCommandSingle(intNo, "AVE USR " & CStr(udtSetting.shtAverageNumberUser))
+                If InStr(UCase(strResponse), "ERROR") > 0 Then intRetval = intRetval Or intMask
             End If
-            If InStr(UCase(strResponse), "ERROR") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
         ' The sensitivity is sent unscaled here, unlike the SNS command further down.
         If udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Then
             strResponse = "ERROR"
-            strResponse = SendCommandSingle(intNo, "OFC SET " & CStr(udtSetting.dblUserSensitivity))
+            strResponse = SendCommandSingle(intNo, "OFC SET " & udtSetting.dblUserSensitivity.ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
@@ -419,18 +421,18 @@ Partial Public Class frmNonoView
         ' report on this same bit.
         If udtSetting.intTGVer = 16908288 AndAlso udtSetting.dblUserSensitivityFil1 <> -1 Then
             'set filament 1 sensitivity
-            strResponse = SendCommandSingle(intNo, "SNS FIL1 " & Format(udtSetting.dblUserSensitivityFil1, "0.00"))
+            strResponse = SendCommandSingle(intNo, "SNS FIL1 " & udtSetting.dblUserSensitivityFil1.ToString("0.00", CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
         If udtSetting.intTGVer = 16908288 AndAlso udtSetting.dblUserSensitivityFil2 <> -1 Then
             'set filament 2 sensitivity
-            strResponse = SendCommandSingle(intNo, "SNS FIL2 " & Format(udtSetting.dblUserSensitivityFil2, "0.00"))
+            strResponse = SendCommandSingle(intNo, "SNS FIL2 " & udtSetting.dblUserSensitivityFil2.ToString("0.00", CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
         If udtSetting.intTGVer = 33685504 Or udtSetting.intTGVer = 16974080 Then
             strResponse = "NG:"
             ' The stored value is divided by 100 before sending, so 250 is sent as "SNS 2.5".
-            strResponse = SendCommandSingle(intNo, "SNS " & CStr(udtSetting.dblUserSensitivity / 100))
+            strResponse = SendCommandSingle(intNo, "SNS " & (udtSetting.dblUserSensitivity / 100).ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "NG:") > 0 Then intRetval = intRetval Or intMask
 
 
