@@ -292,6 +292,24 @@ HasError:
             malblPressStateDeGas(3).Left = CInt(fraPress.Width / 2) + malblPressStateDeGas(0).Left
             malblPressValue(3).Left = CInt(fraPress.Width / 2) + malblPressValue(0).Left
 
+            malblPressALM(3).Top = CInt(fraPress.Height / 2) + malblPressALM(0).Top
+            malblPressWNG(3).Top = CInt(fraPress.Height / 2) + malblPressWNG(0).Top
+            malblPressEMI(3).Top = CInt(fraPress.Height / 2) + malblPressEMI(0).Top
+            malblPressTM(3).Top = CInt(fraPress.Height / 2) + malblPressTM(0).Top
+            malblPressDGS(3).Top = CInt(fraPress.Height / 2) + malblPressDGS(0).Top
+
+            malblPressALM(3).Left = CInt(fraPress.Width / 2) + malblPressALM(0).Left
+            malblPressWNG(3).Left = CInt(fraPress.Width / 2) + malblPressWNG(0).Left
+            malblPressEMI(3).Left = CInt(fraPress.Width / 2) + malblPressEMI(0).Left
+            malblPressTM(3).Left = CInt(fraPress.Width / 2) + malblPressTM(0).Left
+            malblPressDGS(3).Left = CInt(fraPress.Width / 2) + malblPressDGS(0).Left
+
+            malblPressLabel(3).Size = New System.Drawing.Size(26 * 2, 25)
+            malblPressSP1(3).Top = CInt(fraPress.Height / 2) + malblPressSP1(0).Top
+            malblPressSP2(3).Top = CInt(fraPress.Height / 2) + malblPressSP2(0).Top
+            malblPressSP1(3).Left = CInt(fraPress.Width / 2) + malblPressSP1(0).Left
+            malblPressSP2(3).Left = CInt(fraPress.Width / 2) + malblPressSP2(0).Left
+
             For i = 0 To 3
                 ' These sizes are read from each label's current font, so the result depends on
                 ' the size left by the previous layout. The default branch restores the stored
