@@ -227,9 +227,9 @@ Public Class frmSettingTG301C
                 cboSensor.SelectedIndex = 0
         End Select
 
-        ' The stored value is in hundredths and must lie within the TrackBar's 10–300 range. For
+        ' The stored value is in hundredths and is clamped to the TrackBar's 10–300 range. For
         ' example, 200 shows as "2.00".
-        tbUserSensitivity.Value = gaudtSetting(mintNo).dblUserSensitivity
+        tbUserSensitivity.Value = CInt(Math.Max(tbUserSensitivity.Minimum, Math.Min(tbUserSensitivity.Maximum, gaudtSetting(mintNo).dblUserSensitivity)))
         lblUserSensitivityValue.Text = Format(tbUserSensitivity.Value / 100, "0.00")
 
         Select Case gaudtSetting(mintNo).bytMeasON
