@@ -58,6 +58,7 @@ Module modAnalogMeter
 
         Call SetParameters(picImage, O, r)
         g = Graphics.FromImage(picImage.Image)
+        g.Clear(Color.Transparent)
         p = New Pen(Color.Black)
         fnt = New Font("MS UI Gothic", 12.0#)
         sf = New StringFormat
