@@ -226,6 +226,7 @@ Module modPublic
             intMaxIndex = intMaxDataNo
             ReDim Preserve aastrPress(3, intMaxIndex)
             ReDim Preserve aaintStatus(3, intMaxIndex)
+            If intNumber > intMaxIndex Then intNumber = intMaxIndex
         End Sub
 
         ''' <summary>
@@ -466,7 +467,7 @@ Module modPublic
         ''' <remarks></remarks>
         Public Function GetPressString(ByVal intNo As Integer, ByVal intIndex As Integer) As String
             If intNo >= 0 And intNo < 4 Then
-                If intIndex >= 0 And intIndex < intMaxIndex Then
+                If intIndex >= 0 And intIndex <= intMaxIndex Then
                     Return aastrPress(intNo, intIndex)
                 End If
             End If
@@ -689,12 +690,12 @@ Module modPublic
                     intIndex = intIndex + 1
                     ' 最大数以上とったら返す
                     If intIndex > intSaveMaxPoint Then
-                        Array.Sort(Of Integer)(intSavePoint)
+                        Array.Sort(Of Integer)(intSavePoint, 0, intIndex)
                         Return intIndex
                     End If
                 End If
             Next
-            Array.Sort(Of Integer)(intSavePoint)
+            Array.Sort(Of Integer)(intSavePoint, 0, intIndex)
             Return intIndex
         End Function
 
@@ -1033,6 +1034,8 @@ Module modPublic
 
         Return True
 Err:
+        If reader IsNot Nothing Then reader.Close()
+        If fs IsNot Nothing Then fs.Close()
         Return False
     End Function
 
@@ -1083,6 +1086,7 @@ Err:
         objFileReader = New StreamReader(strFileName, System.Text.Encoding.GetEncoding("shift_jis"))
         strLine = objFileReader.ReadLine
         If strLine <> cstrNonoViewAutoSaveFileHeader Then
+            objFileReader.Close()
             Return (intResult Or 1)
         End If
 
@@ -1091,7 +1095,7 @@ Err:
         If Not IsNumeric(strLine) Then
             ' メジャーバージョンエラー
             intResult = intResult Or 2
-            GoTo yyy
+            GoTo yyy1
         End If
         intVersion = CInt(strLine)
         Select Case intVersion
@@ -1099,9 +1103,9 @@ Err:
             Case Is > My.Application.Info.Version.Major
                 ' メジャーバージョンエラー
                 intResult = intResult Or 2
-                GoTo yyy ' intResult
+                GoTo yyy1 ' intResult
             Case Is < My.Application.Info.Version.Major
-                GoTo yyy ' True
+                GoTo yyy1 ' True
             Case Else
                 ' ;//最後のバージョンと同じなら抜ける。
         End Select
@@ -1110,7 +1114,7 @@ Err:
         If Not IsNumeric(strLine) Then
             ' マイナーバージョンエラー
             intResult = intResult Or 2
-            GoTo yyy
+            GoTo yyy2
         End If
         intVersion = CInt(strLine)
         Select Case intVersion
@@ -1118,9 +1122,9 @@ Err:
             Case Is > My.Application.Info.Version.Minor
                 ' マイナーバージョンエラー
                 intResult = intResult Or 2
-                GoTo yyy ' intResult
+                GoTo yyy2 ' intResult
             Case Is < My.Application.Info.Version.Minor
-                GoTo yyy ' True
+                GoTo yyy2 ' True
             Case Else
                 ' ;//最後のバージョンと同じなら抜ける。
         End Select
@@ -1128,7 +1132,7 @@ Err:
         If Not IsNumeric(strLine) Then
             ' マイナーバージョンエラー
             intResult = intResult Or 2
-            GoTo yyy
+            GoTo yyy3
         End If
         intVersion = CInt(strLine)
         Select Case intVersion
@@ -1136,9 +1140,9 @@ Err:
             Case Is > My.Application.Info.Version.MajorRevision
                 ' マイナーバージョンエラー
                 intResult = intResult Or 2
-                GoTo yyy ' intResult
+                GoTo yyy3 ' intResult
             Case Is < My.Application.Info.Version.MajorRevision
-                GoTo yyy ' True
+                GoTo yyy3 ' True
             Case Else
                 ' ;//最後のバージョンと同じなら抜ける。
         End Select
@@ -1161,6 +1165,13 @@ Err:
             Case Else
                 ' ;//最後のバージョンと同じなら抜ける。
         End Select
+        GoTo yyy
+yyy1:
+        strLine = objFileReader.ReadLine()
+yyy2:
+        strLine = objFileReader.ReadLine()
+yyy3:
+        strLine = objFileReader.ReadLine()
 yyy:
         ' ここまでバージョンチェック
 
@@ -1476,6 +1487,7 @@ Err:
 
         Return True
 Err:
+        If fs IsNot Nothing Then fs.Close()
         Return False
     End Function
 
