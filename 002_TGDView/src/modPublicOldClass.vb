@@ -105,9 +105,10 @@ Module modPublicOldClass
 		End Function
 		Public Sub Resize(ByVal intMaxDataNo As Integer)
 			intMaxIndex = intMaxDataNo
-			' Shrinking drops samples past the new last index, and intNumber is left as it was.
+			' Shrinking drops samples past the new last index, and intNumber is capped at the new last index.
 			ReDim Preserve aastrPress(3, intMaxIndex)
 			ReDim Preserve aaintStatus(3, intMaxIndex)
+			If intNumber > intMaxIndex Then intNumber = intMaxIndex
 		End Sub
 
 		Public Sub ClearPressData()
@@ -259,7 +260,7 @@ Module modPublicOldClass
 		End Sub
 
 		Public Function GetPressString(ByVal intNo As Integer, ByVal intIndex As Integer) As String
-			If (intNo >= 0 And intNo < 4) And (intIndex >= 0 And intIndex < intMaxIndex) Then
+			If (intNo >= 0 And intNo < 4) And (intIndex >= 0 And intIndex <= intMaxIndex) Then
 				Return aastrPress(intNo, intIndex)
 			End If
 			Return ""
