@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.Runtime.InteropServices
 
 Public Class frmAdjustTG102CS
@@ -399,9 +400,9 @@ Public Class frmAdjustTG102CS
                 ' The temperature is sent with one decimal, matching the control, for example 23.5
                 ' as "PRN TEMP SET 23.5". _intNo picks the command set and equals the selected
                 ' device after LoadSetting.
-                strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "tempset " & Format(nudTempSensor.Value, "0.0"))
+                strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "tempset " & nudTempSensor.Value.ToString("0.0", CultureInfo.InvariantCulture))
             Else
-                strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN TEMP SET " & Format(nudTempSensor.Value, "0.0"))
+                strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN TEMP SET " & nudTempSensor.Value.ToString("0.0", CultureInfo.InvariantCulture))
             End If
 
             If gaudtSetting(_intNo).intTGVer = &H1030100 Then
@@ -447,9 +448,9 @@ Public Class frmAdjustTG102CS
             Else
                 If gaudtSetting(_intNo).intTGVer = &H1020100 Or gaudtSetting(_intNo).intTGVer = &H1020101 Or gaudtSetting(_intNo).intTGVer = &H1030000 _
                      Or gaudtSetting(_intNo).intTGVer = &H1030100 Or gaudtSetting(_intNo).intTGVer = &H1030001 Then
-                    strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN FULL SET " & Format(nudFullScale.Value, "0.0000"))
+                    strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN FULL SET " & nudFullScale.Value.ToString("0.0000", CultureInfo.InvariantCulture))
                 Else
-                    strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN FULL SET " & Format(nudFullScale.Value, "0.000"))
+                    strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN FULL SET " & nudFullScale.Value.ToString("0.000", CultureInfo.InvariantCulture))
                 End If
             End If
 
@@ -526,10 +527,10 @@ Public Class frmAdjustTG102CS
                     Then
                         ' Sends the pressure in Pa regardless of the unit shown, for example
                         ' 0.0025 as "2.50 E-3".
-                        strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN ZERO PSET " & Format(_dblPaPressure, "0.00 E0"))
+                        strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN ZERO PSET " & _dblPaPressure.ToString("0.00 E0", CultureInfo.InvariantCulture))
                     Else
                         ' Sends the fields as they stand, for example A=2.47, E=-6 as "2.47 E-6".
-                        strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN ZERO SET " & Format(nudZeroOffsetA.Value, "0.00") & " E" & Format(nudZeroOffsetE.Value, "0"))
+                        strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN ZERO SET " & nudZeroOffsetA.Value.ToString("0.00", CultureInfo.InvariantCulture) & " E" & Format(nudZeroOffsetE.Value, "0"))
                     End If
                 End If
 
