@@ -87,6 +87,14 @@ Public Class FileTests
                     ' 本物のオートセーブは読める(空なので廃棄の確認は出ない)
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(gstrAutoSaveFileName), Modals.Answer(DialogResult.OK)).Texts, [Is].EqualTo({"ロード完了"}))
                     Assert.That(Point1(v), [Is].EqualTo(strTip).And.Contains("1 : "))
+                    ' 前のマイナーバージョン(3.10)が書いたオートセーブも同じ値で読める
+                    Dim objSjis As Text.Encoding = Text.Encoding.GetEncoding("shift_jis")
+                    Dim astrOld() As String = IO.File.ReadAllLines(gstrAutoSaveFileName, objSjis)
+                    astrOld(2) = "10"
+                    Dim strOld As String = IO.Path.Combine(mstrDir, "old.txt")
+                    IO.File.WriteAllLines(strOld, astrOld, objSjis)
+                    Assert.That(Press(v.mnuMenuFileOpen, Choose(strOld), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts.Last(), [Is].EqualTo("ロード完了"))
+                    Assert.That(Point1(v), [Is].EqualTo(strTip))
                 End Sub)
         End Using
     End Sub

@@ -109,7 +109,8 @@ Public Class SettingTests
     End Sub
 
     ' 3. TG301C のアナログ出力(仮数/指数/対数/複合リニア = MAN/EXP/LOG/LIN)と測定制御(ノーマル/電気信号 = NOR/EXT):
-    '    ゲージのコードの項目が表示され、選んだ項目のコードが送られる。画面にない平均回数と通信速度はゲージのまま戻る
+    '    ゲージのコードの項目が表示され、選んだ項目のコードが送られる。画面にない平均回数と通信速度はゲージのまま戻る。
+    '    ゲージの感度がつまみの範囲(0.10～3.00)の外でも画面は開く
     <TestCase(2, 1)>
     Public Sub TG301CAnalogAndMeasureControlMatchTheGauge(intAnalog As Integer, intControl As Integer)
         Dim astrOut() As String = {"MAN", "EXP", "LOG", "LIN"}, astrEct() As String = {"NOR", "EXT"}
@@ -121,19 +122,19 @@ Public Class SettingTests
                 Sub(v)
                     v.PublicSendCommand(0, "OUT " & astrOut(intAnalog))
                     v.PublicSendCommand(0, "ECT " & astrEct(intControl))
-                    For Each strCommand As String In {"AVE USR", "AVE USR 30", "BPS 9600"}
+                    For Each strCommand As String In {"AVE USR", "AVE USR 30", "BPS 9600", "SNS 0.05"}
                         v.PublicSendCommand(0, strCommand)
                     Next
                     intSent = objGauges.Received().Length
                     Press(v.cmdSetting, EachDialog(1,
                         Sub(f)
-                            strShown = f.cboAnalog.Text & " " & f.cboMeasureControl.Text
+                            strShown = f.cboAnalog.Text & " " & f.cboMeasureControl.Text & " " & f.lblUserSensitivityValue.Text
                             f.cboAnalog.SelectedIndex = (intAnalog + 1) Mod 4
                             f.cboMeasureControl.SelectedIndex = 1 - intControl
                             f.cmdOK.PerformClick()
                         End Sub))
                 End Sub)
-            Assert.That(strShown, [Is].EqualTo(astrOutItem(intAnalog) & " " & astrEctItem(intControl)))
+            Assert.That(strShown, [Is].EqualTo(astrOutItem(intAnalog) & " " & astrEctItem(intControl) & " 0.10"))
             Assert.That(objGauges.Received(), Does.Contain("CH1:OUT " & astrOut((intAnalog + 1) Mod 4)).And.Contain("CH1:ECT " & astrEct(1 - intControl)))
             Assert.That(objGauges.Received().Skip(intSent), Does.Contain("CH1:AVE USR 30").And.Contain("CH1:BPS 9600"))
         End Using
