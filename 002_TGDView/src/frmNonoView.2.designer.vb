@@ -206,7 +206,7 @@ Partial Class frmNonoView
         Me.cboMaxY.Font = New System.Drawing.Font("MS UI Gothic", 9.0!)
         Me.cboMaxY.FormattingEnabled = True
         Me.cboMaxY.Items.AddRange(New Object() {"+5", "+4", "+3", "+2", "+1", "00", "-1", "-2", "-3", "-4", "-5", "-6", "-7", "-8", "-9"})
-        Me.cboMaxY.Location = New System.Drawing.Point(56, Me.cintLabelXOffsetY1st)
+        Me.cboMaxY.Location = New System.Drawing.Point(56, 32)
         Me.cboMaxY.Name = "cboMaxY"
         Me.cboMaxY.Size = New System.Drawing.Size(48, 20)
         Me.cboMaxY.TabIndex = 3
@@ -215,7 +215,7 @@ Partial Class frmNonoView
         '
         Me.lblMaxYLabel.AutoSize = True
         Me.lblMaxYLabel.Font = New System.Drawing.Font("MS UI Gothic", 9.0!)
-        Me.lblMaxYLabel.Location = New System.Drawing.Point(Me.cintLabelXOffsetY1st, 36)
+        Me.lblMaxYLabel.Location = New System.Drawing.Point(32, 36)
         Me.lblMaxYLabel.Name = "lblMaxYLabel"
         Me.lblMaxYLabel.Size = New System.Drawing.Size(26, 12)
         Me.lblMaxYLabel.TabIndex = 2
@@ -226,7 +226,7 @@ Partial Class frmNonoView
         Me.lblMinYLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblMinYLabel.AutoSize = True
         Me.lblMinYLabel.Font = New System.Drawing.Font("MS UI Gothic", 9.0!)
-        Me.lblMinYLabel.Location = New System.Drawing.Point(Me.cintLabelXOffsetY1st, 269)
+        Me.lblMinYLabel.Location = New System.Drawing.Point(32, 269)
         Me.lblMinYLabel.Name = "lblMinYLabel"
         Me.lblMinYLabel.Size = New System.Drawing.Size(26, 12)
         Me.lblMinYLabel.TabIndex = 4
@@ -803,7 +803,7 @@ Partial Class frmNonoView
         Me.lblPress2ALM.Location = New System.Drawing.Point(2, 70)
         Me.lblPress2ALM.Name = "lblPress2ALM"
         Me.lblPress2ALM.Size = New System.Drawing.Size(31, 12)
-        Me.lblPress2ALM.TabIndex = Me.cintLabelXOffsetY1st
+        Me.lblPress2ALM.TabIndex = 32
         Me.lblPress2ALM.Text = "ALM"
         '
         'lblPress3ALM
@@ -889,7 +889,7 @@ Partial Class frmNonoView
         Me.lblPress4DGS.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.lblPress4DGS.Location = New System.Drawing.Point(39, 216)
         Me.lblPress4DGS.Name = "lblPress4DGS"
-        Me.lblPress4DGS.Size = New System.Drawing.Size(Me.cintLabelXOffsetY1st, 13)
+        Me.lblPress4DGS.Size = New System.Drawing.Size(32, 13)
         Me.lblPress4DGS.TabIndex = 41
         Me.lblPress4DGS.Text = "DGS"
         Me.lblPress4DGS.Visible = False
@@ -901,7 +901,7 @@ Partial Class frmNonoView
         Me.lblPress4ALM.ForeColor = System.Drawing.Color.Red
         Me.lblPress4ALM.Location = New System.Drawing.Point(5, 200)
         Me.lblPress4ALM.Name = "lblPress4ALM"
-        Me.lblPress4ALM.Size = New System.Drawing.Size(Me.cintLabelXOffsetY1st, 13)
+        Me.lblPress4ALM.Size = New System.Drawing.Size(32, 13)
         Me.lblPress4ALM.TabIndex = 40
         Me.lblPress4ALM.Text = "ALM"
         Me.lblPress4ALM.Visible = False

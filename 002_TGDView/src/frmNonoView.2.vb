@@ -294,7 +294,7 @@ Partial Public Class frmNonoView
         ' curve.
         lblPress1Label.ForeColor = colColor
 
-        colColor = Color.FromArgb(255, cintLabelXOffsetX, 255)
+        colColor = Color.FromArgb(255, 64, 255)
         maapenNono(1, 0) = New Pen(colColor, 1)
         maapenNono(1, 1) = New Pen(colColor, 2)
         maapenNono(1, 2) = New Pen(colColor, 4)

@@ -304,13 +304,12 @@ Partial Public Class frmNonoView
 						k = -1
 					End If
 					If ptBefore.X <> Int32.MinValue And ptBefore.Y <> Int32.MinValue And ptNow.X <> Int32.MinValue And ptNow.Y <> Int32.MinValue Then
-						' The label offset constants double here as status bit masks. Bit 64 wins
-						' over bit 32, and a segment takes the stronger pen if either of its two
-						' ends carries the bit. A status of -1 marks a missing reading and never
-						' matches.
-						If (k <> -1 And (k And cintLabelXOffsetX) <> 0) Or (m <> -1 And (m And cintLabelXOffsetX) <> 0) Then
+						' Status bit &H40 (degassing) wins over bit &H20 (tough mode), and a segment
+						' takes the stronger pen if either of its two ends carries the bit. A status
+						' of -1 marks a missing reading and never matches.
+						If (k <> -1 And (k And &H40) <> 0) Or (m <> -1 And (m And &H40) <> 0) Then
 							g.DrawLine(maapenNono(i, 2), ptBefore, ptNow)
-						ElseIf (k <> -1 And (k And cintLabelXOffsetY1st) <> 0) Or (m <> -1 And (m And cintLabelXOffsetY1st) <> 0) Then
+						ElseIf (k <> -1 And (k And &H20) <> 0) Or (m <> -1 And (m And &H20) <> 0) Then
 							g.DrawLine(maapenNono(i, 1), ptBefore, ptNow)
 						Else
 							g.DrawLine(maapenNono(i, 0), ptBefore, ptNow)
@@ -571,9 +570,9 @@ Partial Public Class frmNonoView
 					k = -1
 				End If
 				If ptBefore.X <> Int32.MinValue And ptBefore.Y <> Int32.MinValue And ptNow.X <> Int32.MinValue And ptNow.Y <> Int32.MinValue Then
-					If (j <> -1 And (j And cintLabelXOffsetX) <> 0) Or (k <> -1 And (k And cintLabelXOffsetX) <> 0) Then
+					If (j <> -1 And (j And &H40) <> 0) Or (k <> -1 And (k And &H40) <> 0) Then
 						g.DrawLine(maapenNono(i, 2), ptBefore, ptNow)
-					ElseIf (j <> -1 And (j And cintLabelXOffsetY1st) <> 0) Or (k <> -1 And (k And cintLabelXOffsetY1st) <> 0) Then
+					ElseIf (j <> -1 And (j And &H20) <> 0) Or (k <> -1 And (k And &H20) <> 0) Then
 						g.DrawLine(maapenNono(i, 1), ptBefore, ptNow)
 					Else
 						g.DrawLine(maapenNono(i, 0), ptBefore, ptNow)

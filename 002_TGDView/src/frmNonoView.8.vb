@@ -277,7 +277,7 @@ Continue_For:
                     malblPressEMI(intAddress).ForeColor = Color.White
                 End If
 
-                If maintLastStatus(intAddress) And cintLabelXOffsetX Then
+                If maintLastStatus(intAddress) And &H40 Then
                     '   脱ガス中
                     malblPressStateDeGas(intAddress).ForeColor = Color.Orange
                     malblPressDGS(intAddress).ForeColor = Color.Black
@@ -287,7 +287,7 @@ Continue_For:
                     malblPressDGS(intAddress).ForeColor = Color.White
                 End If
 
-                If maintLastStatus(intAddress) And cintLabelXOffsetY1st Then
+                If maintLastStatus(intAddress) And &H20 Then
                     '   タフゲージ中
                     malblPressStateTough(intAddress).ForeColor = Color.Yellow
                     malblPressTM(intAddress).ForeColor = Color.Black
