@@ -74,7 +74,7 @@ Public Class frmAdjustTG102CS
         _intNo = intNo
         ' For this version the dialog offers only automatic full-scale and zero adjustment, so the
         ' manual options are disabled and auto is preselected.
-        If gaudtSetting(intNo).intTGVer = &H1030100 Then
+        If gaudtSetting(intNo).intTGVer = cintVersionTG301C Then
             optFullScaleManual.Enabled = False
             optZeroOffsetManual.Enabled = False
             optFullScaleAuto.Checked = True
@@ -101,8 +101,8 @@ Public Class frmAdjustTG102CS
 
         'オートエミッション表示設定
         If _
-        gaudtSetting(intNo).intTGVer = &H1020001 Or gaudtSetting(intNo).intTGVer = &H1020100 Or gaudtSetting(intNo).intTGVer = &H1010201 Or _
-        gaudtSetting(intNo).intTGVer = &H1030100 _
+        gaudtSetting(intNo).intTGVer = cintVersionTG200C Or gaudtSetting(intNo).intTGVer = cintVersionTG201C Or gaudtSetting(intNo).intTGVer = cintVersionTG102C Or _
+        gaudtSetting(intNo).intTGVer = cintVersionTG301C _
         Then
             btnAEMSetting.Visible = True
             ' The button text names the action a click will perform, so state 0 offers ON and 1
@@ -116,8 +116,8 @@ Public Class frmAdjustTG102CS
             btnAEMSetting.Visible = False
         End If
 
-        If gaudtSetting(intNo).intTGVer = &H1020100 Or gaudtSetting(intNo).intTGVer = &H1020101 Or gaudtSetting(intNo).intTGVer = &H1030000 _
-            Or gaudtSetting(intNo).intTGVer = &H1030100 Or gaudtSetting(intNo).intTGVer = &H1030001 Then
+        If gaudtSetting(intNo).intTGVer = cintVersionTG201C Or gaudtSetting(intNo).intTGVer = cintVersionTG201P Or gaudtSetting(intNo).intTGVer = cintVersionTG300C _
+            Or gaudtSetting(intNo).intTGVer = cintVersionTG301C Or gaudtSetting(intNo).intTGVer = cintVersionTG300P Then
             ' 新 PRS 圧力値取得
 
             _dblPaPressure = 0
@@ -156,7 +156,7 @@ Public Class frmAdjustTG102CS
             SetZeroOffsetLimit()
             ShowZeroOffsetValue()
             cboUnit.SelectedIndex = _unit
-            If gaudtSetting(intNo).intTGVer <> &H1030100 Then
+            If gaudtSetting(intNo).intTGVer <> cintVersionTG301C Then
                 lblZeroOffsetValue.Text = "(調整値:" & Format(gaudtSetting(intNo).dblZeroOffsetAdjust, "0.00E00") & ")" & Chr(13) & Chr(10) & "※設定した圧力とは異なります。"
                 lblZeroOffsetValue.Visible = True
             End If
@@ -180,7 +180,7 @@ Public Class frmAdjustTG102CS
         End If
 
         ' Skipped for &H1030100, whose full scale is adjusted only automatically.
-        If gaudtSetting(intNo).intTGVer <> &H1030100 Then
+        If gaudtSetting(intNo).intTGVer <> cintVersionTG301C Then
             ' NumericUpDown rejects a Value outside its range, so an out-of-range stored value is
             ' shown as 1 instead.
             If CDec(gaudtSetting(intNo).dblFullScaleAdjust) < nudFullScale.Minimum Or CDec(gaudtSetting(intNo).dblFullScaleAdjust) > nudFullScale.Maximum Then
@@ -283,9 +283,9 @@ Public Class frmAdjustTG102CS
     Private Sub SetZeroOffsetLimit()
 
         If _
-        gaudtSetting(_intNo).intTGVer = &H1020100 Or gaudtSetting(_intNo).intTGVer = &H1020101 Or gaudtSetting(_intNo).intTGVer = &H1030000 Or _
-        gaudtSetting(_intNo).intTGVer = &H1030100 Or _
-        gaudtSetting(_intNo).intTGVer = &H1030001 _
+        gaudtSetting(_intNo).intTGVer = cintVersionTG201C Or gaudtSetting(_intNo).intTGVer = cintVersionTG201P Or gaudtSetting(_intNo).intTGVer = cintVersionTG300C Or _
+        gaudtSetting(_intNo).intTGVer = cintVersionTG301C Or _
+        gaudtSetting(_intNo).intTGVer = cintVersionTG300P _
         Then
             optZeroOffsetManual.Text = "手動(圧力指定)"
             ' Four decimals match the "0.0000" format of the manual full-scale command for these
@@ -396,7 +396,7 @@ Public Class frmAdjustTG102CS
         Dim strResult As String
         If IsNumeric(cboNo.Text) = True Then
 
-            If gaudtSetting(_intNo).intTGVer = &H1030100 Then
+            If gaudtSetting(_intNo).intTGVer = cintVersionTG301C Then
                 ' The temperature is sent with one decimal, matching the control, for example 23.5
                 ' as "PRN TEMP SET 23.5". _intNo picks the command set and equals the selected
                 ' device after LoadSetting.
@@ -405,7 +405,7 @@ Public Class frmAdjustTG102CS
                 strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN TEMP SET " & nudTempSensor.Value.ToString("0.0", CultureInfo.InvariantCulture))
             End If
 
-            If gaudtSetting(_intNo).intTGVer = &H1030100 Then
+            If gaudtSetting(_intNo).intTGVer = cintVersionTG301C Then
                 ' For &H1030100, "NG:" or an empty reply is failure; for other versions, "ERROR"
                 ' or an empty reply.
                 If (InStr(UCase(strResult), "NG:") > 0) Or Len(strResult) = 0 Then
@@ -439,22 +439,22 @@ Public Class frmAdjustTG102CS
 
             If optFullScaleManual.Checked = False Then
 
-                If gaudtSetting(_intNo).intTGVer = &H1030100 Then
+                If gaudtSetting(_intNo).intTGVer = cintVersionTG301C Then
                     strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "fullset")
                 Else
                     strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN FULL SET AUTO")
                 End If
 
             Else
-                If gaudtSetting(_intNo).intTGVer = &H1020100 Or gaudtSetting(_intNo).intTGVer = &H1020101 Or gaudtSetting(_intNo).intTGVer = &H1030000 _
-                     Or gaudtSetting(_intNo).intTGVer = &H1030100 Or gaudtSetting(_intNo).intTGVer = &H1030001 Then
+                If gaudtSetting(_intNo).intTGVer = cintVersionTG201C Or gaudtSetting(_intNo).intTGVer = cintVersionTG201P Or gaudtSetting(_intNo).intTGVer = cintVersionTG300C _
+                     Or gaudtSetting(_intNo).intTGVer = cintVersionTG301C Or gaudtSetting(_intNo).intTGVer = cintVersionTG300P Then
                     strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN FULL SET " & nudFullScale.Value.ToString("0.0000", CultureInfo.InvariantCulture))
                 Else
                     strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "PRN FULL SET " & nudFullScale.Value.ToString("0.000", CultureInfo.InvariantCulture))
                 End If
             End If
 
-            If gaudtSetting(_intNo).intTGVer = &H1030100 Then
+            If gaudtSetting(_intNo).intTGVer = cintVersionTG301C Then
                 If (InStr(UCase(strResult), "NG:") > 0) Or Len(strResult) = 0 Then
                     MsgBox("調整ができませんでした。")
                 Else
@@ -489,9 +489,9 @@ Public Class frmAdjustTG102CS
         SetPaPressure()
         SetPaPressure()
         If _
-        gaudtSetting(_intNo).intTGVer = &H1020100 Or gaudtSetting(_intNo).intTGVer = &H1020101 Or gaudtSetting(_intNo).intTGVer = &H1030000 Or _
-        gaudtSetting(_intNo).intTGVer = &H1030100 Or _
-        gaudtSetting(_intNo).intTGVer = &H1030001 _
+        gaudtSetting(_intNo).intTGVer = cintVersionTG201C Or gaudtSetting(_intNo).intTGVer = cintVersionTG201P Or gaudtSetting(_intNo).intTGVer = cintVersionTG300C Or _
+        gaudtSetting(_intNo).intTGVer = cintVersionTG301C Or _
+        gaudtSetting(_intNo).intTGVer = cintVersionTG300P _
         Then
             ' Only versions that take a pressure are checked against PaMin..PaMax; the others send
             ' an adjustment value.
@@ -505,7 +505,7 @@ Public Class frmAdjustTG102CS
         End If
         ' This version receives a bare "zeroset" whatever mode is chosen, and failure is signalled
         ' by "NG:" rather than "ERROR".
-        If gaudtSetting(_intNo).intTGVer = &H1030100 Then
+        If gaudtSetting(_intNo).intTGVer = cintVersionTG301C Then
             strResult = frmNonoView.PublicSendCommand(CInt(cboNo.Text) - 1, "zeroset")
             strComArray = Split(strResult, " ")
             If (InStr(UCase(strResult), "NG:") > 0) Or Len(strResult) = 0 Then
@@ -521,9 +521,9 @@ Public Class frmAdjustTG102CS
                 Else
 
                     If _
-                    gaudtSetting(_intNo).intTGVer = &H1020100 Or gaudtSetting(_intNo).intTGVer = &H1020101 Or gaudtSetting(_intNo).intTGVer = &H1030000 Or _
-                    gaudtSetting(_intNo).intTGVer = &H1030100 Or _
-                    gaudtSetting(_intNo).intTGVer = &H1030001 _
+                    gaudtSetting(_intNo).intTGVer = cintVersionTG201C Or gaudtSetting(_intNo).intTGVer = cintVersionTG201P Or gaudtSetting(_intNo).intTGVer = cintVersionTG300C Or _
+                    gaudtSetting(_intNo).intTGVer = cintVersionTG301C Or _
+                    gaudtSetting(_intNo).intTGVer = cintVersionTG300P _
                     Then
                         ' Sends the pressure in Pa regardless of the unit shown, for example
                         ' 0.0025 as "2.50 E-3".
@@ -541,8 +541,8 @@ Public Class frmAdjustTG102CS
                 Else
                     MsgBox("調整を行いました。")
                     If _
-                    gaudtSetting(_intNo).intTGVer = &H1020100 Or gaudtSetting(_intNo).intTGVer = &H1020101 Or gaudtSetting(_intNo).intTGVer = &H1030000 Or _
-                    gaudtSetting(_intNo).intTGVer = &H1030001 _
+                    gaudtSetting(_intNo).intTGVer = cintVersionTG201C Or gaudtSetting(_intNo).intTGVer = cintVersionTG201P Or gaudtSetting(_intNo).intTGVer = cintVersionTG300C Or _
+                    gaudtSetting(_intNo).intTGVer = cintVersionTG300P _
                     Then
                         ' After a successful set, these versions are asked for the resulting
                         ' adjustment value. A four-token reply starting "PRN", whose tokens 3 and
@@ -600,8 +600,8 @@ Public Class frmAdjustTG102CS
 
         '機種により表示変更 ただし同じデータ型
         If _
-        gaudtSetting(_intNo).intTGVer = &H1020100 Or gaudtSetting(_intNo).intTGVer = &H1020101 Or gaudtSetting(_intNo).intTGVer = &H1030000 Or _
-        gaudtSetting(_intNo).intTGVer = &H1030001 _
+        gaudtSetting(_intNo).intTGVer = cintVersionTG201C Or gaudtSetting(_intNo).intTGVer = cintVersionTG201P Or gaudtSetting(_intNo).intTGVer = cintVersionTG300C Or _
+        gaudtSetting(_intNo).intTGVer = cintVersionTG300P _
         Then
             Label1.Visible = True
             cboUnit.Visible = True
@@ -609,7 +609,7 @@ Public Class frmAdjustTG102CS
             fraZeroOffset.Size = New Size(534, 159)
             lblTempSensorLabel.Text = "温度調整を行う場合は下記手順で行ってください。" & Chr(13) & Chr(10) & "　１．大気圧で測定を開始する" & Chr(13) & Chr(10) & _
                                         "　２．大気圧で３０分以上放置する" & Chr(13) & Chr(10) & "　３．現在のゲージ温度（または室温）を設定する"
-        ElseIf gaudtSetting(_intNo).intTGVer = &H1030100 Then
+        ElseIf gaudtSetting(_intNo).intTGVer = cintVersionTG301C Then
             cboUnit.Visible = False
             Label1.Visible = False
             optZeroOffsetManual.Enabled = False

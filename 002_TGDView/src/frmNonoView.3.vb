@@ -619,7 +619,7 @@ Partial Public Class frmNonoView
 
 	End Sub
 
-	Private Sub SetPressUnits(Optional ByRef bytYUnit As Byte = 0, Optional ByRef bytXUnit As Byte = 0, Optional ByVal intVersion As Integer = 16842752)
+	Private Sub SetPressUnits(Optional ByRef bytYUnit As Byte = 0, Optional ByRef bytXUnit As Byte = 0, Optional ByVal intVersion As Integer = cintVersionTG100)
 
 		' The flag stays True while the lists are rebuilt and the selections set, and it is
 		' cleared before drawing.

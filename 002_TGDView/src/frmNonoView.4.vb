@@ -198,7 +198,7 @@ L0:
 
         ' The result is never below &H1030000. Gauges whose settings read returns nonzero are
         ' ignored.
-        intReturn = &H1030000
+        intReturn = cintVersionTG300C
         For intNo = 0 To 3
             If GetSettingSingle(intNo, udtSetting, True) <> 0 Then Continue For
             If intReturn < udtSetting.intTGVer Then

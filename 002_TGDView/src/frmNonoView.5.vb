@@ -106,54 +106,54 @@ Partial Public Class frmNonoView
                     End If
                     Select Case UCase(strTemp)
                         Case "100"
-                            udtSetting.intTGVer = &H1010000
+                            udtSetting.intTGVer = cintVersionTG100
                             intflg = 0
                         Case "101", "101S"
-                            udtSetting.intTGVer = &H1010100
+                            udtSetting.intTGVer = cintVersionTG101
                             intflg = 0
                         Case "102", "102S"
-                            udtSetting.intTGVer = &H1010200
+                            udtSetting.intTGVer = cintVersionTG102S
                             intflg = 0
                         Case "102C"
-                            udtSetting.intTGVer = &H1010201
+                            udtSetting.intTGVer = cintVersionTG102C
                             intflg = 0
                         Case "200C"
-                            udtSetting.intTGVer = &H1020001
+                            udtSetting.intTGVer = cintVersionTG200C
                             intflg = 0
                         Case "100S"
-                            udtSetting.intTGVer = &H2010000
+                            udtSetting.intTGVer = cintVersionCCTG100S
                             intflg = 0
                             '2022021
                         Case "110S"
-                            udtSetting.intTGVer = &H2010000
+                            udtSetting.intTGVer = cintVersionCCTG100S
                             intflg = 0
                         Case "200P"
-                            udtSetting.intTGVer = &H1020002
+                            udtSetting.intTGVer = cintVersionTG200P
                             intflg = 0
                         Case "200"
                             ' The test is case-sensitive, so any other spelling of ColdCathode
                             ' gives the other code.
                             If strSplit(1) = "ColdCathode" Then
-                                udtSetting.intTGVer = &H2020000
+                                udtSetting.intTGVer = cintVersionCCTG200
                             Else
-                                udtSetting.intTGVer = &H1020000
+                                udtSetting.intTGVer = cintVersionTG200
                             End If
                             intflg = 0
 
                         Case "201C"
-                            udtSetting.intTGVer = &H1020100
+                            udtSetting.intTGVer = cintVersionTG201C
                             intflg = 0
                         Case "201P"
-                            udtSetting.intTGVer = &H1020101
+                            udtSetting.intTGVer = cintVersionTG201P
                             intflg = 0
                         Case "300C"
-                            udtSetting.intTGVer = &H1030000
+                            udtSetting.intTGVer = cintVersionTG300C
                             intflg = 0
                         Case "301C"
-                            udtSetting.intTGVer = &H1030100
+                            udtSetting.intTGVer = cintVersionTG301C
                             intflg = 0
                         Case "300P"
-                            udtSetting.intTGVer = &H1030001
+                            udtSetting.intTGVer = cintVersionTG300P
                             intflg = 0
                     End Select
                 Else
@@ -243,7 +243,7 @@ Partial Public Class frmNonoView
         intFlgBase = intFlgBase * 2
 
         'TG550Pコマンド
-        If udtSetting.intTGVer = &H1020002 Or udtSetting.intTGVer = &H1020101 Or udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG200P Or udtSetting.intTGVer = cintVersionTG201P Or udtSetting.intTGVer = cintVersionTG300P Then
             ' These three versions skip TGM. The jump lands before the next doubling, so the TGM
             ' bit (2) stays clear and later bits keep the same positions as for other versions.
             GoTo SET_PARAM3
@@ -255,7 +255,7 @@ Partial Public Class frmNonoView
         strSplit = Split(strReply, " ")
         If Len(strReply) > 0 Then
             '返事が有る
-            If udtSetting.intTGVer = &H1010000 Then
+            If udtSetting.intTGVer = cintVersionTG100 Then
                 ' For 1010000 the value is the fourth of exactly four tokens. Any other token
                 ' count ends the whole read, not just this step, unlike most later steps.
                 If UBound(strSplit) <> 3 Then       'PBG190T
@@ -283,11 +283,11 @@ Partial Public Class frmNonoView
                 Else
 
                 End If
-            ElseIf udtSetting.intTGVer = &H1020002 Then
+            ElseIf udtSetting.intTGVer = cintVersionTG200P Then
                 intflg = intflg And Not intFlgBase
-            ElseIf udtSetting.intTGVer = &H1020101 Then
+            ElseIf udtSetting.intTGVer = cintVersionTG201P Then
                 intflg = intflg And Not intFlgBase
-            ElseIf udtSetting.intTGVer = &H1030001 Then
+            ElseIf udtSetting.intTGVer = cintVersionTG300P Then
                 intflg = intflg And Not intFlgBase
 
             Else
@@ -334,7 +334,7 @@ SET_PARAM3:
         intFlgBase = intFlgBase * 2
 
         'B-A  SP1A
-        If udtSetting.intTGVer = &H2020000 Or udtSetting.intTGVer = &H1030100 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Or udtSetting.intTGVer = cintVersionTG301C Then
             ' 2020000 and 1030100 read both setpoints with a single SP1 command that returns four
             ' lines. The first line must be a single token other than NG:. The third line then
             ' holds SP1 attack and release at tokens 2 and 4, and the fourth line holds SP2 the
@@ -490,16 +490,16 @@ SET_PARAM5:
         '*************************************************************
         'TG250 v1.00
         '*************************************************************
-        If udtSetting.intTGVer = &H1010200 Or _
-            udtSetting.intTGVer = &H1010201 Or _
-            udtSetting.intTGVer = &H1020001 Or _
-            udtSetting.intTGVer = &H1020002 Or _
-            udtSetting.intTGVer = &H1020000 Or _
-            udtSetting.intTGVer = &H1020101 Or _
-            udtSetting.intTGVer = &H1020100 Or _
-            udtSetting.intTGVer = &H1030000 Or _
-            udtSetting.intTGVer = &H1030100 Or _
-            udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG102S Or _
+            udtSetting.intTGVer = cintVersionTG102C Or _
+            udtSetting.intTGVer = cintVersionTG200C Or _
+            udtSetting.intTGVer = cintVersionTG200P Or _
+            udtSetting.intTGVer = cintVersionTG200 Or _
+            udtSetting.intTGVer = cintVersionTG201P Or _
+            udtSetting.intTGVer = cintVersionTG201C Or _
+            udtSetting.intTGVer = cintVersionTG300C Or _
+            udtSetting.intTGVer = cintVersionTG301C Or _
+            udtSetting.intTGVer = cintVersionTG300P Then
             'GAS(GASコマンド発行)
             strReply = SendCommandSingle(intNo, "GAS")
             intflg = intflg Or intFlgBase
@@ -545,13 +545,13 @@ SET_PARAM5:
         '*************************************************************
         'LIらしい
         '*************************************************************
-        If (udtSetting.intTGVer = &H1010200 Or _
- udtSetting.intTGVer = &H1010201 Or _
- udtSetting.intTGVer = &H1020001 Or _
- udtSetting.intTGVer = &H1020000 Or _
- udtSetting.intTGVer = &H1020100 Or _
- udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030100) And _
+        If (udtSetting.intTGVer = cintVersionTG102S Or _
+ udtSetting.intTGVer = cintVersionTG102C Or _
+ udtSetting.intTGVer = cintVersionTG200C Or _
+ udtSetting.intTGVer = cintVersionTG200 Or _
+ udtSetting.intTGVer = cintVersionTG201C Or _
+ udtSetting.intTGVer = cintVersionTG300C Or _
+ udtSetting.intTGVer = cintVersionTG301C) And _
  udtSetting.bytGas = 5 Then
 
             'GAS(GASコマンド発行)
@@ -588,14 +588,14 @@ SET_PARAM5:
         '*************************************************************
         'PIらしい
         '*************************************************************
-        If (udtSetting.intTGVer = &H1010201 Or _
- udtSetting.intTGVer = &H1020001 Or _
- udtSetting.intTGVer = &H1020002 Or _
- udtSetting.intTGVer = &H1020100 Or _
- udtSetting.intTGVer = &H1020101 Or _
- udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030100 Or _
- udtSetting.intTGVer = &H1030001) And _
+        If (udtSetting.intTGVer = cintVersionTG102C Or _
+ udtSetting.intTGVer = cintVersionTG200C Or _
+ udtSetting.intTGVer = cintVersionTG200P Or _
+ udtSetting.intTGVer = cintVersionTG201C Or _
+ udtSetting.intTGVer = cintVersionTG201P Or _
+ udtSetting.intTGVer = cintVersionTG300C Or _
+ udtSetting.intTGVer = cintVersionTG301C Or _
+ udtSetting.intTGVer = cintVersionTG300P) And _
  udtSetting.bytGas = 5 Then
 
             'GAS(GASコマンド発行)
@@ -631,8 +631,8 @@ SET_PARAM5:
         '=====================
         '*************************************************************
         'DeviceName取得(DVNコマンド発行)
-        If udtSetting.intTGVer = &H2020000 Or _
- udtSetting.intTGVer = &H1030100 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Or _
+ udtSetting.intTGVer = cintVersionTG301C Then
             ' 2020000 and 1030100 skip DVN. The jump target doubles the bit, so the DVN bit stays
             ' clear and later positions do not move.
             GoTo SET_PARAM6
@@ -682,11 +682,11 @@ SET_PARAM6:
 
         '=====================
         'Emission(AEMコマンド発行)
-        If udtSetting.intTGVer = &H1010201 Or _
-udtSetting.intTGVer = &H1020001 Or _
-udtSetting.intTGVer = &H1020100 Or _
-udtSetting.intTGVer = &H1030000 Or _
-udtSetting.intTGVer = &H1030100 Then
+        If udtSetting.intTGVer = cintVersionTG102C Or _
+udtSetting.intTGVer = cintVersionTG200C Or _
+udtSetting.intTGVer = cintVersionTG201C Or _
+udtSetting.intTGVer = cintVersionTG300C Or _
+udtSetting.intTGVer = cintVersionTG301C Then
             ' For these versions shtEmission holds 0 for OFF and 1 for ON. It starts at 1, so an
             ' unparsed reply reads as ON. The EMI branch below stores a numeric value in the same
             ' field, with 0 meaning AUTO, so what 0 means depends on the version.
@@ -720,13 +720,13 @@ udtSetting.intTGVer = &H1030100 Then
             Else
                 GoTo SET_END
             End If
-        ElseIf udtSetting.intTGVer = &H1010000 Or _
- udtSetting.intTGVer = &H1010100 Or _
- udtSetting.intTGVer = &H1010200 Or _
- udtSetting.intTGVer = &H1020000 Then
+        ElseIf udtSetting.intTGVer = cintVersionTG100 Or _
+ udtSetting.intTGVer = cintVersionTG101 Or _
+ udtSetting.intTGVer = cintVersionTG102S Or _
+ udtSetting.intTGVer = cintVersionTG200 Then
             ' Only 1010200 starts from 0, the same value AUTO stores; the other EMI versions keep
             ' the default of 50.
-            If udtSetting.intTGVer = &H1010200 Then
+            If udtSetting.intTGVer = cintVersionTG102S Then
                 udtSetting.shtEmission = 0
             End If
             strReply = SendCommandSingle(intNo, "EMI")
@@ -784,7 +784,7 @@ SET_PARAM7:
 
         '*************************************************************
         'OUT(OUTコマンド発行)
-        If udtSetting.intTGVer = &H1010000 Then            'v1.00 update
+        If udtSetting.intTGVer = cintVersionTG100 Then            'v1.00 update
             ' For 1010000 an unparsed OUT reply leaves 0 rather than the default of 1.
             udtSetting.bytAnalog = 0
         End If
@@ -822,7 +822,7 @@ SET_PARAM7:
                     ' For 2020000 the second analog output is token 2, so the reply must carry at
                     ' least three tokens. Both outputs share one bit, which is cleared when either
                     ' value matches.
-                    If udtSetting.intTGVer = &H2020000 Then '2009021
+                    If udtSetting.intTGVer = cintVersionCCTG200 Then '2009021
                         Select Case UCase(strSplit(2))
                             Case "MAN", "0"
                                 udtSetting.bytAnalog2 = 0
@@ -852,8 +852,8 @@ SET_PARAM7:
         End If
 
         intFlgBase = intFlgBase * 2
-        If udtSetting.intTGVer = &H1010000 Or _
- udtSetting.intTGVer = &H1010100 Then           'v1.01
+        If udtSetting.intTGVer = cintVersionTG100 Or _
+ udtSetting.intTGVer = cintVersionTG101 Then           'v1.01
 
             '*************************************************************
             'AGL(AGLコマンド発行)
@@ -903,7 +903,7 @@ SET_PARAM7:
 
         '*************************************************************
         'ITV(ITVコマンド発行)
-        If udtSetting.intTGVer = &H1010000 Then           'v1.01
+        If udtSetting.intTGVer = cintVersionTG100 Then           'v1.01
             intflg = intflg Or intFlgBase
             strReply = SendCommandSingle(intNo, "ITV")
 
@@ -932,7 +932,7 @@ SET_PARAM7:
 
 
         '*************************************************************
-        If udtSetting.intTGVer = &H1010100 Then           'v1.01
+        If udtSetting.intTGVer = cintVersionTG101 Then           'v1.01
             '*************************************************************
             'APN(APNコマンド発行)
             intflg = intflg Or intFlgBase
@@ -964,11 +964,11 @@ SET_PARAM7:
 
         '*************************************************************
         'STY(STYコマンド発行)
-        If udtSetting.intTGVer = &H1010201 Or _
- udtSetting.intTGVer = &H1020001 Or _
- udtSetting.intTGVer = &H1020100 Or _
- udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030100 Then
+        If udtSetting.intTGVer = cintVersionTG102C Or _
+ udtSetting.intTGVer = cintVersionTG200C Or _
+ udtSetting.intTGVer = cintVersionTG201C Or _
+ udtSetting.intTGVer = cintVersionTG300C Or _
+ udtSetting.intTGVer = cintVersionTG301C Then
             strReply = SendCommandSingle(intNo, "STY")
             intflg = intflg Or intFlgBase
 
@@ -1000,7 +1000,7 @@ SET_PARAM7:
 
         '*************************************************************
         'COMB(COMBコマンド発行)
-        If udtSetting.intTGVer = &H2020000 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strReply = SendCommandSingle(intNo, "COMB")
             intflg = intflg Or intFlgBase
 
@@ -1046,7 +1046,7 @@ SET_PARAM7:
         ' final bit reflects only config 83. Each value is the first token of the third returned
         ' line and goes to Double without an IsNumeric check. On NG: the defaults 10, 3.572 and
         ' 0.778 stay.
-        If udtSetting.intTGVer = &H2020000 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             '*************************************************************
             'config 81(config 81コマンド発行)
             strTemp2 = SendCommandTriple(intNo, "config 81", 3)
@@ -1106,13 +1106,13 @@ SET_PARAM7:
 
         '*************************************************************
         'PRN TEMP(PRN TEMPコマンド発行)
-        If udtSetting.intTGVer = &H1010201 Or _
- udtSetting.intTGVer = &H1020001 Or _
- udtSetting.intTGVer = &H1020002 Or _
- udtSetting.intTGVer = &H1020101 Or _
- udtSetting.intTGVer = &H1020100 Or _
- udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG102C Or _
+ udtSetting.intTGVer = cintVersionTG200C Or _
+ udtSetting.intTGVer = cintVersionTG200P Or _
+ udtSetting.intTGVer = cintVersionTG201P Or _
+ udtSetting.intTGVer = cintVersionTG201C Or _
+ udtSetting.intTGVer = cintVersionTG300C Or _
+ udtSetting.intTGVer = cintVersionTG300P Then
 
             strReply = SendCommandSingle(intNo, "PRN TEMP")
             intflg = intflg Or intFlgBase
@@ -1151,7 +1151,7 @@ SET_PARAM7:
                 GoTo SET_END
             End If
 
-        ElseIf udtSetting.intTGVer = &H1030100 Then
+        ElseIf udtSetting.intTGVer = cintVersionTG301C Then
 
             ' For 1030100 the value is the first token of the second returned line; only the first
             ' line is tested for NG:.
@@ -1179,13 +1179,13 @@ SET_PARAM9:
 
         '*************************************************************
         'PRN FULL(PRN FULLコマンド発行)
-        If udtSetting.intTGVer = &H1010201 Or _
- udtSetting.intTGVer = &H1020001 Or _
- udtSetting.intTGVer = &H1020002 Or _
- udtSetting.intTGVer = &H1020101 Or _
- udtSetting.intTGVer = &H1020100 Or _
- udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG102C Or _
+ udtSetting.intTGVer = cintVersionTG200C Or _
+ udtSetting.intTGVer = cintVersionTG200P Or _
+ udtSetting.intTGVer = cintVersionTG201P Or _
+ udtSetting.intTGVer = cintVersionTG201C Or _
+ udtSetting.intTGVer = cintVersionTG300C Or _
+ udtSetting.intTGVer = cintVersionTG300P Then
 
             strReply = SendCommandSingle(intNo, "PRN FULL")
             intflg = intflg Or intFlgBase
@@ -1210,7 +1210,7 @@ SET_PARAM9:
             Else
                 GoTo SET_END
             End If
-        ElseIf udtSetting.intTGVer = &H1030100 Then
+        ElseIf udtSetting.intTGVer = cintVersionTG301C Then
 
             strTemp2 = SendCommandTriple(intNo, "config 27", 2)
             intflg = intflg Or intFlgBase
@@ -1237,13 +1237,13 @@ SET_PARAM10:
 
         '*************************************************************
         'PRN ZERO(PRN ZEROコマンド発行)
-        If udtSetting.intTGVer = &H1010201 Or _
- udtSetting.intTGVer = &H1020001 Or _
- udtSetting.intTGVer = &H1020002 Or _
- udtSetting.intTGVer = &H1020101 Or _
- udtSetting.intTGVer = &H1020100 Or _
- udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG102C Or _
+ udtSetting.intTGVer = cintVersionTG200C Or _
+ udtSetting.intTGVer = cintVersionTG200P Or _
+ udtSetting.intTGVer = cintVersionTG201P Or _
+ udtSetting.intTGVer = cintVersionTG201C Or _
+ udtSetting.intTGVer = cintVersionTG300C Or _
+ udtSetting.intTGVer = cintVersionTG300P Then
 
             strReply = SendCommandSingle(intNo, "PRN ZERO")
             intflg = intflg Or intFlgBase
@@ -1270,7 +1270,7 @@ SET_PARAM10:
             Else
                 GoTo SET_END
             End If
-        ElseIf udtSetting.intTGVer = &H1030100 Then
+        ElseIf udtSetting.intTGVer = cintVersionTG301C Then
 
             strTemp2 = SendCommandTriple(intNo, "config 26", 2)
             intflg = intflg Or intFlgBase
@@ -1294,15 +1294,15 @@ SET_PARAM11:
         '===================
         '*************************************************************
         'ECT(ECTコマンド発行)
-        If udtSetting.intTGVer = &H1020001 Or _
-                      udtSetting.intTGVer = &H2010000 Or _
-                      udtSetting.intTGVer = &H1030100 Or _
-                      udtSetting.intTGVer = &H1020002 Or _
- udtSetting.intTGVer = &H1020000 Or _
- udtSetting.intTGVer = &H1020101 Or _
- udtSetting.intTGVer = &H1020100 Or _
- udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG200C Or _
+                      udtSetting.intTGVer = cintVersionCCTG100S Or _
+                      udtSetting.intTGVer = cintVersionTG301C Or _
+                      udtSetting.intTGVer = cintVersionTG200P Or _
+ udtSetting.intTGVer = cintVersionTG200 Or _
+ udtSetting.intTGVer = cintVersionTG201P Or _
+ udtSetting.intTGVer = cintVersionTG201C Or _
+ udtSetting.intTGVer = cintVersionTG300C Or _
+ udtSetting.intTGVer = cintVersionTG300P Then
             strReply = SendCommandSingle(intNo, "ECT")
             intflg = intflg Or intFlgBase
 
@@ -1335,17 +1335,17 @@ SET_PARAM11:
 
         '*************************************************************
         'AVE(AVEコマンド発行)
-        If udtSetting.intTGVer = &H1020001 Or _
-                      udtSetting.intTGVer = &H2010000 Or _
-                      udtSetting.intTGVer = &H1020002 Or _
- udtSetting.intTGVer = &H1020000 Or _
- udtSetting.intTGVer = &H1010201 Or _
- udtSetting.intTGVer = &H1010200 Or _
- udtSetting.intTGVer = &H1020101 Or _
- udtSetting.intTGVer = &H1020100 Or _
- udtSetting.intTGVer = &H1030000 Or _
- udtSetting.intTGVer = &H1030100 Or _
- udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG200C Or _
+                      udtSetting.intTGVer = cintVersionCCTG100S Or _
+                      udtSetting.intTGVer = cintVersionTG200P Or _
+ udtSetting.intTGVer = cintVersionTG200 Or _
+ udtSetting.intTGVer = cintVersionTG102C Or _
+ udtSetting.intTGVer = cintVersionTG102S Or _
+ udtSetting.intTGVer = cintVersionTG201P Or _
+ udtSetting.intTGVer = cintVersionTG201C Or _
+ udtSetting.intTGVer = cintVersionTG300C Or _
+ udtSetting.intTGVer = cintVersionTG301C Or _
+ udtSetting.intTGVer = cintVersionTG300P Then
             strReply = SendCommandSingle(intNo, "AVE")
             intflg = intflg Or intFlgBase
 
@@ -1387,14 +1387,14 @@ SET_PARAM11:
 
         '*************************************************************
         'AVE USR GET(AVE USR GETコマンド発行)
-        If udtSetting.intTGVer = &H1020001 Or _
-         udtSetting.intTGVer = &H1020002 Or _
-         udtSetting.intTGVer = &H1020000 Or _
-         udtSetting.intTGVer = &H1020101 Or _
-         udtSetting.intTGVer = &H1020100 Or _
-         udtSetting.intTGVer = &H1030000 Or _
-         udtSetting.intTGVer = &H1030100 Or _
-         udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG200C Or _
+         udtSetting.intTGVer = cintVersionTG200P Or _
+         udtSetting.intTGVer = cintVersionTG200 Or _
+         udtSetting.intTGVer = cintVersionTG201P Or _
+         udtSetting.intTGVer = cintVersionTG201C Or _
+         udtSetting.intTGVer = cintVersionTG300C Or _
+         udtSetting.intTGVer = cintVersionTG301C Or _
+         udtSetting.intTGVer = cintVersionTG300P Then
 
             strReply = SendCommandSingle(intNo, "AVE USR GET")
             intflg = intflg Or intFlgBase
@@ -1434,11 +1434,11 @@ SET_PARAM11:
 
         '*************************************************************
         'BPS(BPSコマンド発行)
-        If udtSetting.intTGVer = &H1020100 Or _
-                      udtSetting.intTGVer = &H1020101 Or _
-udtSetting.intTGVer = &H1030000 Or _
-udtSetting.intTGVer = &H1030100 Or _
-udtSetting.intTGVer = &H1030001 Then
+        If udtSetting.intTGVer = cintVersionTG201C Or _
+                      udtSetting.intTGVer = cintVersionTG201P Or _
+udtSetting.intTGVer = cintVersionTG300C Or _
+udtSetting.intTGVer = cintVersionTG301C Or _
+udtSetting.intTGVer = cintVersionTG300P Then
             strReply = SendCommandSingle(intNo, "BPS")
             intflg = intflg Or intFlgBase
 
@@ -1474,8 +1474,8 @@ udtSetting.intTGVer = &H1030001 Then
 
         '*************************************************************
         'OFC(OFCコマンド発行)
-        If udtSetting.intTGVer = &H1020100 Or _
-                      udtSetting.intTGVer = &H1030000 Then
+        If udtSetting.intTGVer = cintVersionTG201C Or _
+                      udtSetting.intTGVer = cintVersionTG300C Then
             strReply = SendCommandSingle(intNo, "OFC")
             intflg = intflg Or intFlgBase
 
@@ -1543,7 +1543,7 @@ udtSetting.intTGVer = &H1030001 Then
 
         '*************************************************************
         'SNS FIL1(SNS FIL1コマンド発行)
-        If udtSetting.intTGVer = &H1020000 Then
+        If udtSetting.intTGVer = cintVersionTG200 Then
             strReply = SendCommandSingle(intNo, "SNS FIL1")
             intflg = intflg Or intFlgBase
 
@@ -1578,7 +1578,7 @@ udtSetting.intTGVer = &H1030001 Then
 
         '*************************************************************
         'SNS FIL2(SNS FIL2コマンド発行)
-        If udtSetting.intTGVer = &H1020000 Then
+        If udtSetting.intTGVer = cintVersionTG200 Then
             strReply = SendCommandSingle(intNo, "SNS FIL2")
             intflg = intflg Or intFlgBase
 
@@ -1609,8 +1609,8 @@ udtSetting.intTGVer = &H1030001 Then
         End If
         '*************************************************************
         'SNS(SNSコマンド発行)
-        If udtSetting.intTGVer = &H2020000 Or _
-        udtSetting.intTGVer = &H1030100 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Or _
+        udtSetting.intTGVer = cintVersionTG301C Then
             strReply = SendCommandSingle(intNo, "SNS")
             intflg = intflg Or intFlgBase
 
@@ -1645,7 +1645,7 @@ udtSetting.intTGVer = &H1030001 Then
         udtSetting.bytFilamentSP1 = 9
         '*************************************************************
         'SP1 SET FIL(SP1 SET FILコマンド発行)
-        If udtSetting.intTGVer = &H1020000 Then 'v1.01
+        If udtSetting.intTGVer = cintVersionTG200 Then 'v1.01
             ' bytFilamentSP1 starts at 9, which marks not read. OFF stores 1 and ON stores 0, the
             ' reverse of the reply text. The reply needs at least four tokens.
             strReply = SendCommandSingle(intNo, "SP1 SET FIL")
@@ -1681,7 +1681,7 @@ udtSetting.intTGVer = &H1030001 Then
         udtSetting.bytFilamentSP2 = 9
         '*************************************************************
         'SP2 SET FIL(SP2 SET FILコマンド発行)
-        If udtSetting.intTGVer = &H1020000 Then 'v1.01
+        If udtSetting.intTGVer = cintVersionTG200 Then 'v1.01
             ' bytFilamentSP2 starts at 9, which marks not read, and uses the same reversed OFF/ON
             ' mapping as SP1.
             strReply = SendCommandSingle(intNo, "SP2 SET FIL")
@@ -1716,8 +1716,8 @@ udtSetting.intTGVer = &H1030001 Then
         End If
         '*************************************************************
         'Emission(DCTコマンド発行)
-        If udtSetting.intTGVer = &H2010000 Or _
-                         udtSetting.intTGVer = &H2020000 Then
+        If udtSetting.intTGVer = cintVersionCCTG100S Or _
+                         udtSetting.intTGVer = cintVersionCCTG200 Then
             strReply = SendCommandSingle(intNo, "DCT")
             intflg = intflg Or intFlgBase
 
@@ -1750,7 +1750,7 @@ udtSetting.intTGVer = &H1030001 Then
 
         '*************************************************************
         'EXO(EXOコマンド発行)
-        If udtSetting.intTGVer = &H2020000 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strReply = SendCommandSingle(intNo, "EXO")
             intflg = intflg Or intFlgBase
 
@@ -1783,7 +1783,7 @@ udtSetting.intTGVer = &H1030001 Then
 
         '*************************************************************
         'EXOL(EXOLコマンド発行)
-        If udtSetting.intTGVer = &H2020000 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strReply = SendCommandSingle(intNo, "EXOL")
             intflg = intflg Or intFlgBase
 
@@ -1816,7 +1816,7 @@ udtSetting.intTGVer = &H1030001 Then
 
         '*************************************************************
         'MSS(MSSコマンド発行)
-        If udtSetting.intTGVer = &H1030100 Then
+        If udtSetting.intTGVer = cintVersionTG301C Then
             strReply = SendCommandSingle(intNo, "MSS")
             intflg = intflg Or intFlgBase
 

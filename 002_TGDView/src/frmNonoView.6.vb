@@ -57,7 +57,7 @@ Partial Public Class frmNonoView
         intMask = intMask * 2
 
         ' These three model codes get no TGM command.
-        If udtSetting.intTGVer <> 16908290 AndAlso udtSetting.intTGVer <> 16908545 AndAlso udtSetting.intTGVer <> 16973825 Then
+        If udtSetting.intTGVer <> cintVersionTG200P AndAlso udtSetting.intTGVer <> cintVersionTG201P AndAlso udtSetting.intTGVer <> cintVersionTG300P Then
             'set exploder
             If udtSetting.shtToughModeTemp = 0 Then
                 strResponse = SendCommandSingle(intNo, "TGM DISABLE")
@@ -74,7 +74,7 @@ Partial Public Class frmNonoView
             ' These two model codes report rejections with "NG:" and take the exponent format
             ' without a space. The other models take "0.00 E+00", so 0.0012 is sent as "1.20 E-03"
             ' instead of "1.20E-03".
-            If udtSetting.intTGVer = 33685504 Or udtSetting.intTGVer = 16974080 Then
+            If udtSetting.intTGVer = cintVersionCCTG200 Or udtSetting.intTGVer = cintVersionTG301C Then
                 'If SP1 attack point is not above the old release point - set attack point prior to release point
                 If udtSetting.dblSP1AtackPoint <= gaudtSetting(intNo).dbloldSP1ReleasePoint Then
                     'Set the Attack point before Release 
@@ -114,7 +114,7 @@ Partial Public Class frmNonoView
         End If
         intMask = intMask * 2
         If udtSetting.dblSP2AtackPoint <= udtSetting.dblSP2ReleasePoint Then
-            If udtSetting.intTGVer = 33685504 Or udtSetting.intTGVer = 16974080 Then
+            If udtSetting.intTGVer = cintVersionCCTG200 Or udtSetting.intTGVer = cintVersionTG301C Then
                 'If SP2 attack point is not above the old release point - set attack point prior to release point
                 If udtSetting.dblSP2AtackPoint <= gaudtSetting(intNo).dbloldSP2ReleasePoint Then
                     'Set attack point before release point
@@ -155,7 +155,7 @@ Partial Public Class frmNonoView
         intMask = intMask * 2
         ' Gas is set only for the listed models. A gas code outside 0 to 3 keeps the "ERROR"
         ' preset, so it is counted as rejected.
-        If udtSetting.intTGVer = 16843264 Or udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908290 Or udtSetting.intTGVer = 16908288 Or udtSetting.intTGVer = 16908545 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Or udtSetting.intTGVer = 16973825 Then
+        If udtSetting.intTGVer = cintVersionTG102S Or udtSetting.intTGVer = cintVersionTG102C Or udtSetting.intTGVer = cintVersionTG200C Or udtSetting.intTGVer = cintVersionTG200P Or udtSetting.intTGVer = cintVersionTG200 Or udtSetting.intTGVer = cintVersionTG201P Or udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Or udtSetting.intTGVer = cintVersionTG300P Then
             strResponse = "ERROR"
             Select Case udtSetting.bytGas
                 Case 0
@@ -172,21 +172,21 @@ Partial Public Class frmNonoView
         intMask = intMask * 2
         ' The user ion factor is sent only with user gas (3). With "#.##", 1.234 becomes "1.23"
         ' and 0.25 becomes ".25", with no leading zero.
-        If (udtSetting.intTGVer = 16843264 Or udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908288 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080) AndAlso udtSetting.bytGas = 3 Then
+        If (udtSetting.intTGVer = cintVersionTG102S Or udtSetting.intTGVer = cintVersionTG102C Or udtSetting.intTGVer = cintVersionTG200C Or udtSetting.intTGVer = cintVersionTG200 Or udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C) AndAlso udtSetting.bytGas = 3 Then
             'set ProgUsrGas
             strResponse = SendCommandSingle(intNo, "GAS IUSR " & udtSetting.dblIon.ToString("#.##", CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
         ' Same rule for the Pirani factor, on a slightly different list of models.
-        If (udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908290 Or udtSetting.intTGVer = 16908545 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Or udtSetting.intTGVer = 16973825) AndAlso udtSetting.bytGas = 3 Then
+        If (udtSetting.intTGVer = cintVersionTG102C Or udtSetting.intTGVer = cintVersionTG200C Or udtSetting.intTGVer = cintVersionTG200P Or udtSetting.intTGVer = cintVersionTG201P Or udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Or udtSetting.intTGVer = cintVersionTG300P) AndAlso udtSetting.bytGas = 3 Then
             'set ProgUsrPirGas
             strResponse = SendCommandSingle(intNo, "GAS PUSR " & udtSetting.dblPirani.ToString("#.##", CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
-        ' Every model except 33685504 takes a name, and strName is appended exactly as stored.
-        If udtSetting.intTGVer <> 33685504 Then
+        ' Every model except the CCTG200 takes a name, and strName is appended exactly as stored.
+        If udtSetting.intTGVer <> cintVersionCCTG200 Then
             'set DeviceName
             strResponse = SendCommandSingle(intNo, "DVN SET " & udtSetting.strName)
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
@@ -194,7 +194,7 @@ Partial Public Class frmNonoView
         intMask = intMask * 2
         ' These models switch emission with AEM. An emission value other than 0 or 1 sends nothing
         ' and leaves "ERROR", so the bit is set.
-        If udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Then
+        If udtSetting.intTGVer = cintVersionTG102C Or udtSetting.intTGVer = cintVersionTG200C Or udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Then
             'set Emission
             strResponse = "ERROR"
             Select Case udtSetting.shtEmission
@@ -209,7 +209,7 @@ Partial Public Class frmNonoView
         Else
             ' These models take EMI instead, where 0 means automatic and any other value is sent
             ' as a number.
-            If udtSetting.intTGVer = 16842752 Or udtSetting.intTGVer = 16843008 Or udtSetting.intTGVer = 16843264 Or udtSetting.intTGVer = 16908288 Then
+            If udtSetting.intTGVer = cintVersionTG100 Or udtSetting.intTGVer = cintVersionTG101 Or udtSetting.intTGVer = cintVersionTG102S Or udtSetting.intTGVer = cintVersionTG200 Then
                 'set Emission
                 If udtSetting.shtEmission = 0 Then
                     strResponse = SendCommandSingle(intNo, "EMI AUTO")
@@ -223,7 +223,7 @@ Partial Public Class frmNonoView
         'set Analog
         strResponse = "ERROR"
         'analog output of this gauge type is set for both channels at once
-        If udtSetting.intTGVer = 33685504 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strResponse = "NG:"
             Dim strSetOuput As String = "OUT"
 
@@ -280,37 +280,37 @@ Partial Public Class frmNonoView
         intMask = intMask * 2
 
         'set Angle
-        If udtSetting.intTGVer = 16842752 Or udtSetting.intTGVer = 16843008 Then
+        If udtSetting.intTGVer = cintVersionTG100 Or udtSetting.intTGVer = cintVersionTG101 Then
             strResponse = SendCommandSingle(intNo, "AGL " & CStr(udtSetting.shtDispAngle))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
         'set Log type
         strResponse = "ERROR"
-        ' Only 16842752 (ITV) and 16843008 (APN) send shtLog. The other listed models always get
-        ' "APN 0", and 33685504 is treated as accepted without sending anything. A model code not
+        ' Only the TG100 (ITV) and TG101 (APN) send shtLog. The other listed models always get
+        ' "APN 0", and the CCTG200 is treated as accepted without sending anything. A model code not
         ' listed here keeps "ERROR" and sets the bit.
-        If udtSetting.intTGVer = 16842752 Then strResponse = SendCommandSingle(intNo, "ITV " & CStr(udtSetting.shtLog))
-        If udtSetting.intTGVer = 16843008 Then strResponse = SendCommandSingle(intNo, "APN " & CStr(udtSetting.shtLog))
-        If udtSetting.intTGVer = 16843264 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 16843265 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 16908289 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 33619968 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 33685504 Then strResponse = "OK"
-        If udtSetting.intTGVer = 16908290 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 16908288 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 16908544 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 16908545 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 16973824 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 16974080 Then strResponse = SendCommandSingle(intNo, "APN 0")
-        If udtSetting.intTGVer = 16973825 Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG100 Then strResponse = SendCommandSingle(intNo, "ITV " & CStr(udtSetting.shtLog))
+        If udtSetting.intTGVer = cintVersionTG101 Then strResponse = SendCommandSingle(intNo, "APN " & CStr(udtSetting.shtLog))
+        If udtSetting.intTGVer = cintVersionTG102S Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG102C Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG200C Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionCCTG100S Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionCCTG200 Then strResponse = "OK"
+        If udtSetting.intTGVer = cintVersionTG200P Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG200 Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG201C Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG201P Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG300C Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG301C Then strResponse = SendCommandSingle(intNo, "APN 0")
+        If udtSetting.intTGVer = cintVersionTG300P Then strResponse = SendCommandSingle(intNo, "APN 0")
 
         If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         intMask = intMask * 2
         ' The sensor type is sent only when blnIsEmission is False. From here on, several checks
         ' no longer treat an empty reply as a rejection.
         If Not udtSetting.blnIsEmission Then
-            If udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Then
+            If udtSetting.intTGVer = cintVersionTG102C Or udtSetting.intTGVer = cintVersionTG200C Or udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Then
                 'set Gauge type
                 strResponse = "ERROR"
                 Select Case udtSetting.bytSensor
@@ -326,7 +326,7 @@ Partial Public Class frmNonoView
         End If
         intMask = intMask * 2
         'set combination mode
-        If udtSetting.intTGVer = 33685504 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             ' Any nonzero bytCombination or bytCombinationType is sent as 1. For example,
             ' bytCombination 2 with type 0 sends "COMB 1 0".
             strResponse = "NG:"
@@ -349,27 +349,27 @@ Partial Public Class frmNonoView
 
         intMask = intMask * 2
         'set combination fullscale
-        If udtSetting.intTGVer = 33685504 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strResponse = "NG:"
             ' The value is written with the invariant number format.
             strResponse = SendCommandSingle(intNo, "config 81 " & udtSetting.dblCombiLinFullscale.ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "NG:") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
-        If udtSetting.intTGVer = 33685504 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strResponse = "NG:"
             strResponse = SendCommandSingle(intNo, "config 82 " & udtSetting.dblCombiLogParameter.ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "NG:") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
-        If udtSetting.intTGVer = 33685504 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strResponse = "NG:"
             strResponse = SendCommandSingle(intNo, "config 83 " & udtSetting.dblCombiLogmultiplier.ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "NG:") > 0 Then intRetval = intRetval Or intMask
 
         End If
         intMask = intMask * 2
-        If udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 33619968 Or udtSetting.intTGVer = 16908290 Or udtSetting.intTGVer = 16908288 Or udtSetting.intTGVer = 16908545 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Or udtSetting.intTGVer = 16973825 Then
+        If udtSetting.intTGVer = cintVersionTG200C Or udtSetting.intTGVer = cintVersionCCTG100S Or udtSetting.intTGVer = cintVersionTG200P Or udtSetting.intTGVer = cintVersionTG200 Or udtSetting.intTGVer = cintVersionTG201P Or udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Or udtSetting.intTGVer = cintVersionTG300P Then
             strResponse = "ERROR"
             Select Case udtSetting.bytMeasureControl
                 Case 0
@@ -382,7 +382,7 @@ Partial Public Class frmNonoView
             If InStr(UCase(strResponse), "ERROR") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
-        If udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 33619968 Or udtSetting.intTGVer = 16908290 Or udtSetting.intTGVer = 16908288 Or udtSetting.intTGVer = 16843264 Or udtSetting.intTGVer = 16843265 Or udtSetting.intTGVer = 16908545 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Or udtSetting.intTGVer = 16973825 Then
+        If udtSetting.intTGVer = cintVersionTG200C Or udtSetting.intTGVer = cintVersionCCTG100S Or udtSetting.intTGVer = cintVersionTG200P Or udtSetting.intTGVer = cintVersionTG200 Or udtSetting.intTGVer = cintVersionTG102S Or udtSetting.intTGVer = cintVersionTG102C Or udtSetting.intTGVer = cintVersionTG201P Or udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Or udtSetting.intTGVer = cintVersionTG300P Then
             strResponse = "ERROR"
             Select Case udtSetting.bytAverageNumberIndex
                 Case 0
@@ -401,7 +401,7 @@ Partial Public Class frmNonoView
             If InStr(UCase(strResponse), "ERROR") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
-        If udtSetting.intTGVer = 16908289 Or udtSetting.intTGVer = 16908290 Or udtSetting.intTGVer = 16908288 Or udtSetting.intTGVer = 16908545 Or udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Or udtSetting.intTGVer = 16973825 Then
+        If udtSetting.intTGVer = cintVersionTG200C Or udtSetting.intTGVer = cintVersionTG200P Or udtSetting.intTGVer = cintVersionTG200 Or udtSetting.intTGVer = cintVersionTG201P Or udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Or udtSetting.intTGVer = cintVersionTG300P Then
             ' The user averaging count is sent only when index 4 (USR) was chosen above.
             If udtSetting.bytAverageNumberIndex = 4 Then
                 strResponse = "ERROR"
@@ -411,7 +411,7 @@ Partial Public Class frmNonoView
         End If
         intMask = intMask * 2
         ' The sensitivity is sent unscaled here, unlike the SNS command further down.
-        If udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Then
+        If udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Then
             strResponse = "ERROR"
             strResponse = SendCommandSingle(intNo, "OFC SET " & udtSetting.dblUserSensitivity.ToString(CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Then intRetval = intRetval Or intMask
@@ -419,17 +419,17 @@ Partial Public Class frmNonoView
         intMask = intMask * 2
         ' -1 means "leave unchanged" for each filament. Both filaments, and the SNS step below,
         ' report on this same bit.
-        If udtSetting.intTGVer = 16908288 AndAlso udtSetting.dblUserSensitivityFil1 <> -1 Then
+        If udtSetting.intTGVer = cintVersionTG200 AndAlso udtSetting.dblUserSensitivityFil1 <> -1 Then
             'set filament 1 sensitivity
             strResponse = SendCommandSingle(intNo, "SNS FIL1 " & udtSetting.dblUserSensitivityFil1.ToString("0.00", CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
-        If udtSetting.intTGVer = 16908288 AndAlso udtSetting.dblUserSensitivityFil2 <> -1 Then
+        If udtSetting.intTGVer = cintVersionTG200 AndAlso udtSetting.dblUserSensitivityFil2 <> -1 Then
             'set filament 2 sensitivity
             strResponse = SendCommandSingle(intNo, "SNS FIL2 " & udtSetting.dblUserSensitivityFil2.ToString("0.00", CultureInfo.InvariantCulture))
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
-        If udtSetting.intTGVer = 33685504 Or udtSetting.intTGVer = 16974080 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Or udtSetting.intTGVer = cintVersionTG301C Then
             strResponse = "NG:"
             ' The stored value is divided by 100 before sending, so 250 is sent as "SNS 2.5".
             strResponse = SendCommandSingle(intNo, "SNS " & (udtSetting.dblUserSensitivity / 100).ToString(CultureInfo.InvariantCulture))
@@ -440,7 +440,7 @@ Partial Public Class frmNonoView
 
         intMask = intMask * 2
         ' 9 means "leave unchanged". 0 sends ON, and any other value sends OFF.
-        If udtSetting.intTGVer = 16908288 AndAlso udtSetting.bytFilamentSP1 <> 9 Then
+        If udtSetting.intTGVer = cintVersionTG200 AndAlso udtSetting.bytFilamentSP1 <> 9 Then
             If udtSetting.bytFilamentSP1 = 0 Then
                 strResponse = SendCommandSingle(intNo, "SP1 SET FIL ON")
             Else
@@ -449,7 +449,7 @@ Partial Public Class frmNonoView
             If InStr(UCase(strResponse), "ERROR") > 0 Or Len(strResponse) = 0 Then intRetval = intRetval Or intMask
         End If
 
-        If udtSetting.intTGVer = 16908288 AndAlso udtSetting.bytFilamentSP2 <> 9 Then
+        If udtSetting.intTGVer = cintVersionTG200 AndAlso udtSetting.bytFilamentSP2 <> 9 Then
             If udtSetting.bytFilamentSP2 = 0 Then
                 strResponse = SendCommandSingle(intNo, "SP2 SET FIL ON")
             Else
@@ -460,7 +460,7 @@ Partial Public Class frmNonoView
 
         ' The discharge trigger reports on the same bit as the filament setpoints. A value other
         ' than 0 or 1 keeps "NG:" and is counted as rejected.
-        If udtSetting.intTGVer = 33619968 Or udtSetting.intTGVer = 33685504 Then
+        If udtSetting.intTGVer = cintVersionCCTG100S Or udtSetting.intTGVer = cintVersionCCTG200 Then
             strResponse = "NG:"
             Select Case udtSetting.bytDischargeTrigger
                 Case 0
@@ -471,7 +471,7 @@ Partial Public Class frmNonoView
             If InStr(UCase(strResponse), "NG:") > 0 Then intRetval = intRetval Or intMask
         End If
         intMask = intMask * 2
-        If udtSetting.intTGVer = 33685504 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strResponse = "NG:"
             ' Outputs 1 to 3 are fixed. Only the fourth is chosen, 5 for bytSP2Signal 1 and 4
             ' otherwise.
@@ -491,7 +491,7 @@ Partial Public Class frmNonoView
 
         End If
         intMask = intMask * 2
-        If udtSetting.intTGVer = 33685504 Then
+        If udtSetting.intTGVer = cintVersionCCTG200 Then
             strResponse = "NG:"
             ' Only the last logic value follows bytSP2Logic; the first four are fixed.
             Dim strExtSet As String = "EXOL 0 1 0 0 "
@@ -509,7 +509,7 @@ Partial Public Class frmNonoView
         End If
 
         intMask = intMask * 2
-        If udtSetting.intTGVer = 16974080 Then
+        If udtSetting.intTGVer = cintVersionTG301C Then
             strResponse = "NG:"
             ' A value other than 0 or 1 sends nothing and keeps "NG:", so it is counted as
             ' rejected.
@@ -524,7 +524,7 @@ Partial Public Class frmNonoView
         End If
 
         intMask = intMask * 2
-        If udtSetting.intTGVer = 16908544 Or udtSetting.intTGVer = 16908545 Or udtSetting.intTGVer = 16973824 Or udtSetting.intTGVer = 16974080 Or udtSetting.intTGVer = 16973825 Then
+        If udtSetting.intTGVer = cintVersionTG201C Or udtSetting.intTGVer = cintVersionTG201P Or udtSetting.intTGVer = cintVersionTG300C Or udtSetting.intTGVer = cintVersionTG301C Or udtSetting.intTGVer = cintVersionTG300P Then
             strResponse = "ERROR"
             ' This is the final command. If the controller switches rate, anything sent after this
             ' would have to use the new rate.

@@ -32,98 +32,98 @@ Partial Public Class frmNonoView
                 ' only when that dialog returns OK, and a nonzero result from SetSettingSingle is
                 ' reported as a failure.
                 Select Case gaudtSetting(intAddress).intTGVer
-                    Case &H1010000
+                    Case cintVersionTG100
                         frmSettingTG100.LoadSetting(intAddress)
                         If frmSettingTG100.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。" & vbCrLf & "測定を停止してから設定して下さい。")
                             End If
                         End If
-                    Case &H1010100
+                    Case cintVersionTG101
                         frmSettingTG101.LoadSetting(intAddress)
                         If frmSettingTG101.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1010200
+                    Case cintVersionTG102S
                         frmSettingTG102S.LoadSetting(intAddress)
                         If frmSettingTG102S.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1010201
+                    Case cintVersionTG102C
                         frmSettingTG102CS.LoadSetting(intAddress)
                         If frmSettingTG102CS.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1020001
+                    Case cintVersionTG200C
                         frmSettingTG200C.LoadSetting(intAddress)
                         If frmSettingTG200C.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H2010000
+                    Case cintVersionCCTG100S
                         frmSettingCCTG100S.LoadSetting(intAddress)
                         If frmSettingCCTG100S.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H2020000
+                    Case cintVersionCCTG200
                         frmSettingCCTG200.LoadSetting(intAddress)
                         If frmSettingCCTG200.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1020002
+                    Case cintVersionTG200P
                         frmSettingTG200P.LoadSetting(intAddress)
                         If frmSettingTG200P.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1020000
+                    Case cintVersionTG200
                         frmSettingTG200.LoadSetting(intAddress)
                         If frmSettingTG200.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1020100
+                    Case cintVersionTG201C
                         frmSettingTG201C.LoadSetting(intAddress)
                         If frmSettingTG201C.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1020101
+                    Case cintVersionTG201P
                         frmSettingTG201P.LoadSetting(intAddress)
                         If frmSettingTG201P.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1030000
+                    Case cintVersionTG300C
                         frmSettingTG300C.LoadSetting(intAddress)
                         If frmSettingTG300C.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1030100
+                    Case cintVersionTG301C
                         frmSettingTG301C.LoadSetting(intAddress)
                         If frmSettingTG301C.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
                                 MsgBox("正しく設定できませんでした。")
                             End If
                         End If
-                    Case &H1030001
+                    Case cintVersionTG300P
                         frmSettingTG300P.LoadSetting(intAddress)
                         If frmSettingTG300P.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             If SetSettingSingle(intAddress, gaudtSetting(intAddress)) Then
@@ -175,14 +175,14 @@ Continue_For:
                 ' Only these model codes can be adjusted; all others close their port and are left
                 ' out of the mask.
                 Case _
-                        &H1010201, _
-                        &H1020001, _
-                        &H1020002, _
-                        &H1020100, _
-                        &H1020101, _
-                        &H1030000, _
-                        &H1030100, _
-                        &H1030001
+                        cintVersionTG102C, _
+                        cintVersionTG200C, _
+                        cintVersionTG200P, _
+                        cintVersionTG201C, _
+                        cintVersionTG201P, _
+                        cintVersionTG300C, _
+                        cintVersionTG301C, _
+                        cintVersionTG300P
 
                     If GetSettingSingle(intAddress, gaudtSetting(intAddress), False) Then
                         GoTo Close_Comm
@@ -705,7 +705,7 @@ Continue_For:
 
         gfrmLog.SetObjectScroll(False)
         gfrmLog.hsbGraph_ValueChanged(Nothing, Nothing)
-        gfrmLog.SetPressUnits(mbytLastUnit, 0, &H1010201)
+        gfrmLog.SetPressUnits(mbytLastUnit, 0, cintVersionTG102C)
 
         gfrmLog.DrawAllImages()
 

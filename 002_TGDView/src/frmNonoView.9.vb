@@ -37,7 +37,7 @@ Partial Public Class frmNonoView
             Else
                 mnuFusenInput.Visible = True
                 mnuFusenDelete.Visible = True
-                mintVersion = &H1010201
+                mintVersion = cintVersionTG102C
                 Call SetPressUnits(mudtLogDatas.bytUnit, 0, mintVersion)
                 Call SetObjectScroll(True)
                 Call hsbGraph_ValueChanged(Nothing, Nothing)
