@@ -102,31 +102,31 @@ Partial Public Class frmNonoView
 		Dim i As Integer
 		Dim intX As Integer
 		Dim intY As Integer
-		Dim intStdblOneGraduationOffset As Integer
+		Dim intLabelXOffsetY As Integer
 		Dim strDrawText As String
 
-		For i = 0 To 10
-			intX = CInt((intGraphWidth - 1) / 10 * i)
+		For i = 0 To cintDevideXLines
+			intX = CInt((intGraphWidth - 1) / cintDevideXLines * i)
 			Select Case bytXUnit
 				Case 1
 					' With intIncreaseX of 1, intStartX of 0 and mintMaxGraphData of 100, the
 					' labels read 0, 10, ... 100.
-					strDrawText = CStr((i * (mintMaxGraphData / 10) * mudtGraphDatas.intIncreaseX + mudtGraphDatas.intStartX) * gintPressTimer / 1000)
+					strDrawText = CStr((i * (mintMaxGraphData / cintDevideXLines) * mudtGraphDatas.intIncreaseX + mudtGraphDatas.intStartX) * gintPressTimer / 1000)
 				Case Else
-					strDrawText = CStr(i * (mintMaxGraphData / 10) * mudtGraphDatas.intIncreaseX + mudtGraphDatas.intStartX)
+					strDrawText = CStr(i * (mintMaxGraphData / cintDevideXLines) * mudtGraphDatas.intIncreaseX + mudtGraphDatas.intStartX)
 			End Select
 			' Labels longer than four characters alternate between two rows, 32 px and 16 px above
 			' the bottom, so that neighbouring labels do not overlap.
-			If strDrawText.Length > 4 Then
+			If strDrawText.Length > cintLabelXMaxLength Then
 				If i Mod 2 = 0 Then
-					intStdblOneGraduationOffset = cintLabelXOffsetY1st
+					intLabelXOffsetY = cintLabelXOffsetY1st
 				Else
-					intStdblOneGraduationOffset = cintLabelXOffsetY1st \ 2
+					intLabelXOffsetY = cintLabelXOffsetY2nd
 				End If
 			Else
-				intStdblOneGraduationOffset = cintLabelXOffsetY1st
+				intLabelXOffsetY = cintLabelXOffsetY1st
 			End If
-			g.DrawString(strDrawText, fontDraw, System.Drawing.Brushes.White, cintLabelXOffsetX + intX, picBG.Height - intStdblOneGraduationOffset, drawFormat)
+			g.DrawString(strDrawText, fontDraw, System.Drawing.Brushes.White, cintLabelXOffsetX + intX, picBG.Height - intLabelXOffsetY, drawFormat)
 		Next
 
 		If mintViewMode = 0 Then
@@ -141,34 +141,34 @@ Partial Public Class frmNonoView
 					' item SelectedIndex + i is the exponent max - i. For example, max "+2" (index
 					' 3) with i = 1 gives "+1". cboAllY must stay at least as long as this
 					' reaches.
-					g.DrawString("1.0E" & cboAllY.Items(cboMaxY.SelectedIndex + i).ToString, fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+					g.DrawString("1.0E" & cboAllY.Items(cboMaxY.SelectedIndex + i).ToString, fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 				Next
 			End If
 		Else
 			' This scale is linear, with 10 steps from 1.0E(max) at the top down to 0.0 at the
 			' bottom. Step i is (10 - i) x 10^(max-1).
 			intY = CInt((intGraphHeight - 1) / 10 * 0)
-			g.DrawString("1.0E" & CStr(mintGraphMaxY), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("1.0E" & CStr(mintGraphMaxY), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 1)
-			g.DrawString("9.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("9.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 2)
-			g.DrawString("8.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("8.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 3)
-			g.DrawString("7.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("7.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 4)
-			g.DrawString("6.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("6.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 5)
-			g.DrawString("5.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("5.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 6)
-			g.DrawString("4.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("4.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 7)
-			g.DrawString("3.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("3.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 8)
-			g.DrawString("2.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("2.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 9)
-			g.DrawString("1.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("1.0E" & CStr(mintGraphMaxY - 1), fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 			intY = CInt((intGraphHeight - 1) / 10 * 10)
-			g.DrawString("0.0", fontDraw, System.Drawing.Brushes.White, 10, 10 + intY)
+			g.DrawString("0.0", fontDraw, System.Drawing.Brushes.White, cintLabelYOffsetX, cintLabelYOffsetY + intY)
 		End If
 
 		g.Dispose()
@@ -198,10 +198,10 @@ Partial Public Class frmNonoView
 		g.DrawLine(pen, picGraph.Width - 1, 0, picGraph.Width - 1, picGraph.Height - 1)
 
 		'縦線
-		For i = 1 To 9
+		For i = 1 To cintDevideXLines - 1
 			' These are X positions despite the variable name: nine inner lines at tenths of the
 			' width.
-			intY = CInt((picGraph.Width - 1) / 10 * i)
+			intY = CInt((picGraph.Width - 1) / cintDevideXLines * i)
 			g.DrawLine(pen, intY, 0, intY, picGraph.Height)
 		Next
 

@@ -779,7 +779,7 @@ Continue_For:
                 mintMaxGraphData = 100
                 ' Doubling stops once zoom * 100 reaches 360000; starting from 1, the largest zoom
                 ' is 4096, since 2048 * 100 = 204800 still doubles.
-                If mintZoom * mintMaxGraphData < 360000 Then
+                If mintZoom * mintMaxGraphData < cintMaxLogData Then
                     mintZoom = mintZoom * 2
                 End If
         End Select
