@@ -8,14 +8,14 @@
 # logs every line to stubs/bin/gaugestub.log. TGDVIEW_EXE overrides the program path.
 set -e
 ROOT=$(cd "$(dirname "$0")/.." && pwd); S=$ROOT/stubs; B=$S/bin
-APP=${TGDVIEW_EXE:-$ROOT/002_TGDView/src/bin/Debug/net48/TGDView.exe}
+APP=${TGDVIEW_EXE:-$ROOT/TGDView/src/bin/Debug/net48/TGDView.exe}
 STUB=$S/GaugeStub/bin/Debug/net48/GaugeStub.exe
 PORT=/dev/ttyUSB90; DEV=$B/gauge-pty; LOG=$B/gaugestub.log
 [ $# -gt 0 ] || set -- TG102C CCTG200 TG301C
 mkdir -p "$B"
 gcc -shared -fPIC -o "$B/ptyshim.so" "$S/ptyshim.c" -ldl
 [ -f "$STUB" ] || dotnet build "$S/GaugeStub" -v q -nologo
-[ -f "$APP" ] || dotnet build "$ROOT/002_TGDView/src" -v q -nologo
+[ -f "$APP" ] || dotnet build "$ROOT/TGDView/src" -v q -nologo
 export LANG=C MONO_IOMAP=all
 rm -f "$PORT" "$DEV"
 socat pty,raw,echo=0,link=$PORT pty,raw,echo=0,link=$DEV & SOCAT=$!
