@@ -51,7 +51,7 @@ Public Class SettingTests
         Next
     End Sub
 
-    ' 1. 機種ごとの設定画面がゲージの値(SP1 リリース 2.00E-03 Pa / ピラニ 2 Pa)で開き、単位の変更が書き戻される
+    ' 機種ごとの設定画面がゲージの値(SP1 リリース 2.00E-03 Pa / ピラニ 2 Pa)で開き、単位の変更が書き戻される
     <TestCase("TG100", "TG101", "TG102S")>
     <TestCase("TG102C", "TG200", "TG200C")>
     <TestCase("TG200P", "TG201C", "TG201P")>
@@ -83,7 +83,7 @@ Public Class SettingTests
         End Using
     End Sub
 
-    ' 2. 読んだ設定を画面で全部変えて書き、読み直すと変えた値が戻る
+    ' 読んだ設定を画面で全部変えて書き、読み直すと変えた値が戻る
     <TestCase("TG201C", "CCTG200", "TG200")>
     <TestCase("TG100", "TG301C", "CCTG100S")>
     Public Sub SettingsRoundTripThroughTheGauge(ParamArray astrModels() As String)
@@ -108,7 +108,7 @@ Public Class SettingTests
         Assert.That(lstRead, [Is].EqualTo(lstSet))
     End Sub
 
-    ' 3. TG301C のアナログ出力(仮数/指数/対数/複合リニア = MAN/EXP/LOG/LIN)と測定制御(ノーマル/電気信号 = NOR/EXT):
+    ' TG301C のアナログ出力(仮数/指数/対数/複合リニア = MAN/EXP/LOG/LIN)と測定制御(ノーマル/電気信号 = NOR/EXT):
     '    ゲージのコードの項目が表示され、選んだ項目のコードが送られる。画面にない平均回数と通信速度はゲージのまま戻る。
     '    ゲージの感度がつまみの範囲(0.10～3.00)の外でも画面は開く
     <TestCase(2, 1)>
@@ -159,7 +159,7 @@ Public Class SettingTests
         End Using
     End Sub
 
-    ' 4. ゲージのないチャンネルは「接続機器がありません」、ログ取得中は設定を断る
+    ' ゲージのないチャンネルは「接続機器がありません」、ログ取得中は設定を断る
     <Test>
     Public Sub SettingWithoutGaugeOrWhileLoggingIsRefused()
         Using objGauges As New Gauges("none")
