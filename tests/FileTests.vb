@@ -113,11 +113,28 @@ Public Class FileTests
                     ' 新しい取得でログと付箋を消す(1件だけ)
                     Poll(v, 1, Modals.Answer(DialogResult.Yes))
                     Assert.That(Point1(v), [Is].EqualTo("Point=1"))
+                    ' ログでないクラスを入れた .nnv は、そのクラスを作らずに開けない
+                    Dim strOther As String = IO.Path.Combine(mstrDir, "other.nnv")
+                    Using objStream As IO.FileStream = IO.File.Create(strOther)
+                        Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(objStream, New Stranger())
+                    End Using
+                    Assert.That(Press(v.mnuMenuFileOpen, Choose(strOther), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts.Last(), [Is].EqualTo("エラー。開けませんでした。"))
+                    Assert.That(Stranger.blnMade, [Is].False)
                     Assert.That(Press(v.mnuMenuFileOpen, Choose(strFile), Modals.Answer(DialogResult.Yes), Modals.Answer(DialogResult.OK)).Texts.Last(), [Is].EqualTo("ロード完了"))
                     Assert.That(Point1(v), [Is].EqualTo(strTip & vbCrLf & "before vent"))
                 End Sub)
         End Using
     End Sub
+
+    ''' <summary>ログでないクラス。ファイルから作られると blnMade が立つ</summary>
+    <Serializable>
+    Public Class Stranger
+        Public Shared blnMade As Boolean
+        <Runtime.Serialization.OnDeserialized>
+        Private Sub Made(ByVal objContext As Runtime.Serialization.StreamingContext)
+            blnMade = True
+        End Sub
+    End Class
 
     <Test>
     Public Sub CsvHasTheLogValuesAndNotes()

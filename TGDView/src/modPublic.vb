@@ -1473,6 +1473,8 @@ Err:
         Dim fs As New System.IO.FileStream(strFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
         '読み込むBinaryFormatterオブジェクトを作成する
         Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+        ' ログのクラス以外は作らない
+        bf.Binder = New LogFileBinder()
 
         '逆シリアル化して読み込む
         udtLogDatas = DirectCast(bf.Deserialize(fs), GraphDatas)
@@ -1490,6 +1492,19 @@ Err:
         If fs IsNot Nothing Then fs.Close()
         Return False
     End Function
+
+    ''' <summary>
+    ''' ログファイルの読み込みで、GraphDatas と FusenDatas 以外のクラスを拒む
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private Class LogFileBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            If typeName = GetType(GraphDatas).FullName Then Return GetType(GraphDatas)
+            If typeName = GetType(FusenDatas).FullName Then Return GetType(FusenDatas)
+            Throw New System.Runtime.Serialization.SerializationException(typeName)
+        End Function
+    End Class
 
     ''' <summary>
     ''' ログファイルを保存する
